@@ -285,7 +285,7 @@ namespace CYVETO.SQLDeploy.UnitTests
 			// Runs the drop script against master with the version table update off, and passes
 			// only if the upgrader raises no error event.
 			settings.Connection = "Pooling=false;Integrated Security=SSPI;Persist Security Info=False;Data Source=(local);Initial Catalog=master;";
-			settings.Mode = UserModeEnum.UseExistingScripts;
+			settings.Mode = UserModeEnum.SingleFileMode;
 			settings.ShouldUpdateVersionTable = false;
 
 			DatabaseUpgrader du = new DatabaseUpgrader();
@@ -390,7 +390,7 @@ namespace CYVETO.SQLDeploy.UnitTests
             Settings settings = new Settings();
 
             settings.Connection = "Pooling=false;Integrated Security=SSPI;Persist Security Info=False;Data Source=(local);Initial Catalog=master;";
-            settings.Mode = UserModeEnum.UseExistingScripts;
+            settings.Mode = UserModeEnum.SingleFileMode;
             settings.ShouldUpdateVersionTable = false;
 
             DatabaseUpgrader du = new DatabaseUpgrader();

@@ -678,7 +678,7 @@ Public Class DatabaseUpgrader
         If m.Success Then
             Return re.Replace(queryString, String.Format(item & "={0};", value))
         Else
-            Return queryString & ";" & item & "=" & value & ";"
+            Return queryString.TrimEnd(";"c) & ";" & item & "=" & value & ";"
         End If
     End Function
 #End Region

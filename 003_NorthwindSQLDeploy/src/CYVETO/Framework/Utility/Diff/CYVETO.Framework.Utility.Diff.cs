@@ -18,23 +18,4 @@ namespace CYVETO.Framework.Utility.Diff
 		/// </summary>
 		Heuristic = 1
 	}
-
-	/// <summary>
-	/// Difference type enumeration.
-	/// </summary>
-	public enum DifferenceTypes
-	{
-		/// <summary>
-		/// Value has been added.
-		/// </summary>
-		Added,
-		/// <summary>
-		/// Value has been deleted.
-		/// </summary>
-		Deleted,
-		/// <summary>
-		/// Value has been changed.
-		/// </summary>
-		Changed
-	}
 }
