@@ -51,11 +51,11 @@ Public Class frmStep30RunMode
         rdoManual.Checked = False
 
         Select Case gsettings.Mode
-            Case UserModeEnum.DirectoryUpgrade
+            Case UserModeEnum.AutomaticMode
                 rdoAutomatic.Checked = True
-            Case UserModeEnum.SingleFile
+            Case UserModeEnum.SingleFileMode
                 rdoManual.Checked = True
-            Case UserModeEnum.ReconcileScripts
+            Case UserModeEnum.ReconcileMode
                 rdoReconcile.Checked = True
         End Select
     End Sub
@@ -81,21 +81,21 @@ Public Class frmStep30RunMode
         Dim intType As Integer = -1
 
         If rdoAutomatic.Checked Then
-            gsettings.Mode = UserModeEnum.DirectoryUpgrade
+            gsettings.Mode = UserModeEnum.AutomaticMode
             intType = 1
         ElseIf rdoReconcile.Checked Then
-            gsettings.Mode = UserModeEnum.ReconcileScripts
+            gsettings.Mode = UserModeEnum.ReconcileMode
             intType = 2
         ElseIf rdoServer2Server.Checked Then
             Dim formNext As frmStep35PickServers = frmStep35PickServers.FrmLogon()
             MyBase.OnNext(formNext)
             Exit Sub
         Else
-            gsettings.Mode = UserModeEnum.SingleFile
+            gsettings.Mode = UserModeEnum.SingleFileMode
             intType = 3
         End If
 
-        If gsettings.Mode = UserModeEnum.DirectoryUpgrade Or gsettings.Mode = UserModeEnum.ReconcileScripts Then
+        If gsettings.Mode = UserModeEnum.AutomaticMode Or gsettings.Mode = UserModeEnum.ReconcileMode Then
             Dim formNext As frmStep40SelectSQLFiles = frmStep40SelectSQLFiles.FrmLogon()
             ' Picking directory upgrade (1) and later reconcile (2) reloads the form, since 2 <>
             ' 1, while picking 1 again keeps its earlier state.
@@ -104,7 +104,7 @@ Public Class frmStep30RunMode
                 intLastOpend = intType
             End If
             MyBase.OnNext(formNext)
-        ElseIf gsettings.Mode = UserModeEnum.SingleFile Then
+        ElseIf gsettings.Mode = UserModeEnum.SingleFileMode Then
             Dim formNext As frmStep40SelectOneFile = frmStep40SelectOneFile.FrmLogon()
             If intType <> intLastOpend Then
                 formNext.LoadForm()

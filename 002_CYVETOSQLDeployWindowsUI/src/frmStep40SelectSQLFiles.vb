@@ -173,7 +173,7 @@ Public Class frmStep40SelectSQLFiles
             strConnection = gsettings.Connection
         End If
         ' Warn user about New Database
-        If strConnection = "" And Not gsettings.Mode = UserModeEnum.Advanced Then
+        If strConnection = "" And Not gsettings.Mode = UserModeEnum.ReconcileMode Then
             Me.pnlNoDatabase.Visible = True
             Me.btnDefaultFiles.Visible = False
             Dim alertText As String = "No valid connection string to the database could be found. Because of this SQL Deploy cannot determine what files have already been run." & ControlChars.NewLine & "Please make sure only new script files are selected."

@@ -52,7 +52,7 @@ Friend Class frmStep50ScriptType
                    ' In compare mode the scripts target a copy, so the label shows the name with
                    ' "_TEMP" appended; for example "Sales" becomes "Sales_TEMP". In other modes
                    ' the bare name is shown.
-                   If gsettings.Mode = UserModeEnum.ModeCompare Then
+                   If gsettings.Mode = UserModeEnum.ReconcileMode Then
                        strTEMP = "_TEMP"
                    End If
                    frm.lblOptionDatabase.Text = "Creating New Database Called '" & strDatabaseFromSql & strTEMP & "'"
@@ -95,7 +95,7 @@ Friend Class frmStep50ScriptType
        Dim _Form As Form
        ' New and compare modes pick several files, so going back refreshes and returns to the
        ' multi-file page. Other modes return to the single-file page.
-       If gsettings.Mode = UserModeEnum.ModeNew Or gsettings.Mode = UserModeEnum.ModeCompare Then
+       If gsettings.Mode = UserModeEnum.AutomaticMode Or gsettings.Mode = UserModeEnum.ReconcileMode Then
            frmStep40SelectSQLFiles.FrmLogon.RefreshExistingList()
            _Form = frmStep40SelectSQLFiles.FrmLogon
        Else
@@ -128,7 +128,7 @@ Friend Class frmStep50ScriptType
        If strDatabaseFromSql.Length > 0 Then
 
            lblTitle.Text = "Infomation"
-           If gsettings.Mode = UserModeEnum.ModeCompare Then
+           If gsettings.Mode = UserModeEnum.ReconcileMode Then
                lblDescription.Text = "A temporary database will be created so that a comparison can be performed"
            Else
                lblDescription.Text = "A new database will be created"
@@ -142,7 +142,7 @@ Friend Class frmStep50ScriptType
            ' Only compare mode shows the original database name and the step list in lblInfo2;
            ' the lines above hide them in every other case.
            Dim strTEMP As String = ""
-           If gsettings.Mode = UserModeEnum.ModeCompare Then
+           If gsettings.Mode = UserModeEnum.ReconcileMode Then
                strTEMP = "_TEMP"
                lblExistingDatabase.Visible = True
                picExistingDatabase.Visible = True

@@ -115,7 +115,7 @@ Friend Class frmStep60ValidateConnection
         lblUpdateVersionTable.Visible = False
 
         'show action on all other versions
-        If Loader.gsettings.Mode <> CYVETO.SQLDeploy.Business.UserModeEnum.ReconcileScriptMode Then
+        If Loader.gsettings.Mode <> CYVETO.SQLDeploy.Business.UserModeEnum.ReconcileMode Then
             ' The version-table option is shown in every mode except ReconcileScriptMode.
             chkUpdateVersionTable.Visible = True
             lblUpdateVersionTable.Visible = True
@@ -229,7 +229,7 @@ Friend Class frmStep60ValidateConnection
                 ' Reconcile mode needs the database named by the first loaded script to exist
                 ' already. If IsConnectionValid(False, 5) returns False, the page shows the error
                 ' and stays where it is.
-                If Loader.gsettings.Mode = CYVETO.SQLDeploy.Business.UserModeEnum.ReconcileScriptMode Then
+                If Loader.gsettings.Mode = CYVETO.SQLDeploy.Business.UserModeEnum.ReconcileMode Then
                     Dim strDatabaseName As String
                     Dim strConn As String
                     strDatabaseName = Loader.gsqlFiles(0).GetDatabaseName()
@@ -381,6 +381,14 @@ Friend Class frmStep60ValidateConnection
     Private Sub cmdRulesLink_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles cmdRulesLink.LinkClicked
         ' Opens a fixed address with the shell's default handler.
         System.Diagnostics.Process.Start("http://www.vendor.example/Methodology/RulesToBetterInterfaces.aspx#DatabaseSettingsUdl")
+    End Sub
+
+    ''' <summary>
+    ''' The "..." button's handler was not in the given code; an OLE DB Data Link (UDL) dialog is a
+    ''' Windows component that is not available here, so the user is told to type the string.
+    ''' </summary>
+    Private Sub btnUDL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        MessageBox.Show("The Data Link dialog is not available here: please type the connection string.", "Connection", MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 
     Private Sub lnkPoolingInfo_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkPoolingInfo.LinkClicked

@@ -84,7 +84,7 @@ Friend Class frmStep70Finished
         lblLastInfo.Text = "The CYVETO SQL Script Wizard has all information it needs to create a new database or upgrade the existing database."
         pnlUpgradeDatabase.Visible = False
 
-        If gsettings.Mode = UserModeEnum.VerifyScripts Then
+        If gsettings.Mode = UserModeEnum.ReconcileMode Then
             lblLastInfo.Text = "The CYVETO SQL Script Wizard has all information it needs to create the temporary database. The two databases will then be scripted to file so that a comparison can be performed."
         Else
             If gstrLastScriptRun.Length = 0 Then
@@ -119,7 +119,7 @@ Friend Class frmStep70Finished
         System.Windows.Forms.Application.DoEvents()
         Try
 
-            If gsettings.Mode = UserModeEnum.VerifyScripts Then
+            If gsettings.Mode = UserModeEnum.ReconcileMode Then
                 mStatusForm.FormShow()
                 mStatusForm.CancelEnabled = True
                 databaseUpgrader.ReconcileScripts(gsqlFiles, gsettings, True)
@@ -164,7 +164,7 @@ Friend Class frmStep70Finished
 
     Protected Overrides Sub FillTitleDescription()
 
-        If gsettings.Mode = UserModeEnum.VerifyScripts Then
+        If gsettings.Mode = UserModeEnum.ReconcileMode Then
             lblTitle.Text = "Reconcile your database"
             lblDescription.Text = ""
         Else

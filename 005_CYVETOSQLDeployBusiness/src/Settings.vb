@@ -123,6 +123,7 @@ Public Class Settings
     ''' </summary>
     Function IsConnectionValid(ByVal throwError As Boolean, ByVal timeoutSeconds As Integer) As Boolean
         Try
+            If Connection = "" Then Throw New InvalidOperationException("No connection string")
             Dim builder As New SqlConnectionStringBuilder(Connection)
             builder.ConnectTimeout = timeoutSeconds
             Using cn As New SqlConnection(builder.ConnectionString)

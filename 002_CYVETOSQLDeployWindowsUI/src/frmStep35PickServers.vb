@@ -1,0 +1,18 @@
+''' <summary>
+''' The step that step 30 names behind its server-to-server radio button, which the designer keeps
+''' hidden: only the shared instance that line reaches through FrmLogon.
+''' </summary>
+Public Class frmStep35PickServers
+    Inherits frmBase
+
+    Private Shared frmThis As frmStep35PickServers
+
+    Public Shared ReadOnly Property FrmLogon() As frmStep35PickServers
+        Get
+            If frmThis Is Nothing Then
+                frmThis = New frmStep35PickServers()
+            End If
+            Return frmThis
+        End Get
+    End Property
+End Class
