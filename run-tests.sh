@@ -7,6 +7,12 @@ export MONO_IOMAP=all
 dotnet build CYVETOSQLDeploy.sln -nologo -v q || exit 1
 
 out=$(mktemp -d)
+# The SQL Server stand-in on 127.0.0.1:1433 with a fresh data folder; Windows logins go through
+# gss-ntlmssp with the stand-in's NTLM user file.
+export NTLM_USER_FILE="$PWD/stubs/sqlserver/ntlm_users"
+python3 stubs/sqlserver/server.py --data "$out/data" >"$out/sql.log" 2>&1 & srv=$!
+trap 'kill $srv 2>/dev/null; rm -rf "$out"' EXIT
+for i in $(seq 100); do grep -q ready "$out/sql.log" && break; sleep 0.1; done
 passed=0; failed=0
 run() { # run DLL [nunit-console options...]
   local dll=$1; shift
@@ -25,9 +31,7 @@ PY
 }
 
 run 005_CYVETOSQLDeployBusiness/tests/bin/Debug/CYVETO.SQLDeploy.Business.Tests.dll
-run 004_CYVETOSQLDeployUnitTests/src/bin/Debug/CYVETO.SQLDeploy.UnitTests.dll \
-  -run:CYVETO.SQLDeploy.UnitTests.DatabaseUpgraderTests.SetValueInQueryStringTest,CYVETO.SQLDeploy.UnitTests.DatabaseUpgraderTests.CreateXMLFileTest,CYVETO.SQLDeploy.UnitTests.DatabaseUpgraderTests.CreateValidXMLFileTest
+run 004_CYVETOSQLDeployUnitTests/src/bin/Debug/CYVETO.SQLDeploy.UnitTests.dll
 
-rm -rf "$out"
 echo "$passed passed, $failed failed"
 [ "$failed" -eq 0 ] && [ "$passed" -gt 0 ]

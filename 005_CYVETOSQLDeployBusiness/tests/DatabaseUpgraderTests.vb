@@ -168,21 +168,27 @@ Public Class DatabaseUpgraderTests
     <Test()> _
     Public Sub ReconcileFindsIdenticalAndChangedDatabases()
         Dim finder As SQLFileFinder = CreateDatabase()
-        Dim settings As Settings = FolderSettings(Master.Replace("master", "UpgraderTestDB"))
-        settings.Mode = UserModeEnum.ReconcileMode
-        Dim html As String = NewUpgrader().ReconcileScripts(finder.EnabledFiles(), settings, False)
+        Dim html As String = Reconcile(finder)
         Assert.IsTrue(mFinished.IsSuccess, html)
         StringAssert.Contains("identical", html)
 
-        Using cn As New SqlConnection(settings.Connection)
+        Using cn As New SqlConnection(Master.Replace("master", "UpgraderTestDB"))
             cn.Open()
             Call New SqlCommand("CREATE VIEW [AddedByHand] AS SELECT [Id] FROM [Items]", cn).ExecuteNonQuery()
         End Using
-        finder.FillAdvanced(settings)
-        html = NewUpgrader().ReconcileScripts(finder.EnabledFiles(), settings, False)
+        html = Reconcile(finder)
         Assert.IsFalse(mFinished.IsSuccess)
         StringAssert.Contains("AddedByHand", html)
         Assert.AreEqual(0, Scalar("SELECT COUNT(*) FROM sysdatabases WHERE name = 'UpgraderTestDB_TEMP'", Master), "The temporary database is dropped")
     End Sub
+
+    ' Reconciles the database with the folder's scripts, as the wizard's reconcile mode does.
+    Private Function Reconcile(ByVal finder As SQLFileFinder) As String
+        Dim settings As Settings = FolderSettings(Master)
+        settings.Mode = UserModeEnum.ReconcileMode
+        settings.IsNewDatabase = True
+        finder.FillAdvanced(settings)
+        Return NewUpgrader().ReconcileScripts(finder.EnabledFiles(), settings, False)
+    End Function
 
 End Class

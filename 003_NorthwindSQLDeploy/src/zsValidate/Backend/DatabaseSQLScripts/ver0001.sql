@@ -1,0 +1,3 @@
+-- Version 1: creates the sample database.
+CREATE DATABASE SSWSQLDeployNorthwindSample
+GO
