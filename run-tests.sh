@@ -11,8 +11,11 @@ out=$(mktemp -d)
 # gss-ntlmssp with the stand-in's NTLM user file.
 export NTLM_USER_FILE="$PWD/stubs/sqlserver/ntlm_users"
 python3 stubs/sqlserver/server.py --data "$out/data" >"$out/sql.log" 2>&1 & srv=$!
-trap 'kill $srv 2>/dev/null; rm -rf "$out"' EXIT
+# The web sample on 127.0.0.1:8080 (nginx and Mono's FastCGI server, see 003_NorthwindSQLDeploy/host).
+003_NorthwindSQLDeploy/host/serve >"$out/web.log" 2>&1 & web=$!
+trap 'kill $srv $web 2>/dev/null; wait; rm -rf "$out"' EXIT
 for i in $(seq 100); do grep -q ready "$out/sql.log" && break; sleep 0.1; done
+for i in $(seq 120); do curl -sf -o /dev/null http://127.0.0.1:8080/zsValidate/Backend/ && break; sleep 1; done
 passed=0; failed=0
 run() { # run DLL [nunit-console options...]
   local dll=$1; shift
@@ -32,6 +35,7 @@ PY
 
 run 005_CYVETOSQLDeployBusiness/tests/bin/Debug/CYVETO.SQLDeploy.Business.Tests.dll
 run 004_CYVETOSQLDeployUnitTests/src/bin/Debug/CYVETO.SQLDeploy.UnitTests.dll
+run 003_NorthwindSQLDeploy/tests/bin/Debug/NorthwindSQLDeploy.Tests.dll
 
 echo "$passed passed, $failed failed"
 [ "$failed" -eq 0 ] && [ "$passed" -gt 0 ]

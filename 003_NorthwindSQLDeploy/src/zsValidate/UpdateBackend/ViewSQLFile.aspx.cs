@@ -35,7 +35,7 @@ namespace NorthwindSQLDeploy.zsValidate.UpdateBackend
 			
 			// The trailing separator makes the prefix test match whole folder names. A path in
 			// "Scripts2" does not pass as a path under "Scripts".
-			string scriptsFolder = Path.GetFullPath(Server.MapPath(Global.NorthwindSQLDeployDatabaseScriptsDir)).TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar;
+			string scriptsFolder = Path.GetFullPath(Server.MapPath(zsValidate.Backend.Global.NorthwindSQLDeployDatabaseScriptsDir)).TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar;
 			// GetFullPath resolves ".." segments first, so the prefix test below compares the
 			// folder the path actually names.
 			string fullPath = Path.GetFullPath(Server.MapPath(filePath));

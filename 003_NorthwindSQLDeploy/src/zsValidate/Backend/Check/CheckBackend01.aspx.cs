@@ -39,7 +39,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Check
                     Response.Redirect("./");
 				}
 
-				RenriVia.ClientUtil clientUtil = new RenriVia.ClientUtil();
+				RenriVia.RenriVia.ClientUtil clientUtil = new RenriVia.RenriVia.ClientUtil();
 
 				// Whatever catalog the stored string named, Initial Catalog is replaced with the
 				// deployment database name before ClientUtil uses it.

@@ -224,7 +224,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Check
 				// Stores the checked connection string under the session key CheckBackend01
 				// requires; a failed check stays on this page with its message already set.
 				Session["ConnectionString"] = conStr;
-				Response.Redirect("./CheckBackend02.aspx");
+				Response.Redirect("./CheckBackend01.aspx");
 			}
 			else
 			{

@@ -15,7 +15,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Check
 	{
 		private void Page_Load(object sender, System.EventArgs e)
 		{
-			Response.Redirect("./CheckBackend01.aspx");
+			Response.Redirect("./CheckBackend02.aspx");
 		}
 
 		#region Web Form Designer generated code

@@ -15,7 +15,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Drop
 	{
 		private void Page_Load(object sender, System.EventArgs e)
 		{
-			Response.Redirect("./DropBackend01.aspx");
+			Response.Redirect("./DropBackend02.aspx");
 		}
 
 		#region Web Form Designer generated code

@@ -142,6 +142,8 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Reconcile
 			s.Connection = DBUtils.SetValueInConnectionString(s.Connection, "Initial Catalog", "");
 			du.UpgradeDatabase(sqlFiles, s, databaseName + "_TEMP", true);
 			Response.BufferOutput							= true;
+			// Mono's runtime can let the handlers' Response.End be caught inside the upgrader
+			Response.End();
 		}
 
 		private void DropTempDatabase(string DBName, bool silentMode)

@@ -19,7 +19,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Reset
 		private void Page_Load(object sender, System.EventArgs e)
 		{
 			// Put user code to initialize the page here
-			Response.Redirect("./ResetBackend01.aspx");
+			Response.Redirect("./ResetBackend02.aspx");
 		}
 		#endregion
 

@@ -207,7 +207,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Reset
 			{
 				Session["ConnectionString"]			= conStr;
 				
-				Response.Redirect("./ResetBackend02.aspx");
+				Response.Redirect("./ResetBackend01.aspx");
 			}
 			else
 			{

@@ -48,7 +48,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Update
 			Settings settings = new Settings();
 
 			settings.FolderPath = Server.MapPath(Global.NorthwindSQLDeployDatabaseScriptsDir);
-			settings.Mode = UserModeEnum.SimpleInterface;
+			settings.Mode = UserModeEnum.AutomaticMode;
 
 			SQLFileFinder SQLFinder  = new SQLFileFinder();
 			// The finder is filled from the folder path in simple-interface mode and then bound

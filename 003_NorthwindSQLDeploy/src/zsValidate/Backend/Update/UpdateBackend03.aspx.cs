@@ -117,7 +117,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Update
 			// if theres is a version table the database already exists
 			if (du.zsDataVersionTableExists(settings))
 			{
-				RenriVia.ClientUtil clientUtil = new RenriVia.ClientUtil();
+				RenriVia.RenriVia.ClientUtil clientUtil = new RenriVia.RenriVia.ClientUtil();
    			    clientUtil.strCnn = Session["ConnectionString"].ToString();
     			clientUtil.strSQLScriptPath = Server.MapPath(Global.NorthwindSQLDeployDatabaseScriptsDir);
 			    // The method is called for its effect of filling the two version properties read
@@ -355,6 +355,8 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Update
 			// UpgradeDatabase raises the status, finished and error events subscribed above.
 			du.UpgradeDatabase(files, settings, "",true);
 			Response.BufferOutput = true;
+			// Mono's runtime can let the handlers' Response.End be caught inside the upgrader
+			Response.End();
 
 		}
 
