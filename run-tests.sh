@@ -13,7 +13,9 @@ export NTLM_USER_FILE="$PWD/stubs/sqlserver/ntlm_users"
 python3 stubs/sqlserver/server.py --data "$out/data" >"$out/sql.log" 2>&1 & srv=$!
 # The web sample on 127.0.0.1:8080 (nginx and Mono's FastCGI server, see 003_NorthwindSQLDeploy/host).
 003_NorthwindSQLDeploy/host/serve >"$out/web.log" 2>&1 & web=$!
-trap 'kill $srv $web 2>/dev/null; wait; rm -rf "$out"' EXIT
+# The wizard's tests open its forms on a virtual screen.
+if [ -z "${DISPLAY:-}" ]; then Xvfb :98 -screen 0 1024x768x24 >/dev/null 2>&1 & xvfb=$!; export DISPLAY=:98; fi
+trap 'kill $srv $web ${xvfb:-} 2>/dev/null; wait; rm -rf "$out"' EXIT
 for i in $(seq 100); do grep -q ready "$out/sql.log" && break; sleep 0.1; done
 for i in $(seq 120); do curl -sf -o /dev/null http://127.0.0.1:8080/zsValidate/Backend/ && break; sleep 1; done
 passed=0; failed=0
@@ -36,6 +38,7 @@ PY
 run 005_CYVETOSQLDeployBusiness/tests/bin/Debug/CYVETO.SQLDeploy.Business.Tests.dll
 run 004_CYVETOSQLDeployUnitTests/src/bin/Debug/CYVETO.SQLDeploy.UnitTests.dll
 run 003_NorthwindSQLDeploy/tests/bin/Debug/NorthwindSQLDeploy.Tests.dll
+run 002_CYVETOSQLDeployWindowsUI/tests/bin/Debug/CYVETO.SQLDeploy.WindowsUI.Tests.dll
 
 echo "$passed passed, $failed failed"
 [ "$failed" -eq 0 ] && [ "$passed" -gt 0 ]

@@ -309,7 +309,8 @@ Module Loader
 
             End If
         Else
-            Application.Exit()
+            ' Already confirmed: Application.Exit raises this for each form it closes, so calling
+            ' it again here would recurse; the form just closes.
         End If
     End Sub
 

@@ -192,7 +192,8 @@ Public Class frmBase
 
     Private Sub mnuKB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuKB.Click
         ' Process.Start with a web address opens it in the default browser through the shell.
-        System.Diagnostics.Process.Start("http://www.vendor.example/KB/KBResult.aspx?searchOn=Products&searchFor=CYVETO%20SQL%20Deploy")
+        ' Mono's shell execute never reaches xdg-open (the desktop's default handler): call it.
+        System.Diagnostics.Process.Start("xdg-open", "http://www.vendor.example/KB/KBResult.aspx?searchOn=Products&searchFor=CYVETO%20SQL%20Deploy")
     End Sub
 
     Private Sub mnuOptions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuOptions.Click
@@ -201,12 +202,13 @@ Public Class frmBase
     ''' <summary>
     ''' Each sample item opens its folder in Explorer. The Access and WebForm paths add a leading
     ''' backslash to Application.StartupPath, which has no trailing separator.
+    ''' Mono reads a started program's arguments as a shell would, so backslashes go as slashes.
     ''' </summary>
     Private Sub mnuSampleAccess_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSampleAccess.Click
         Dim path As String
         path = Application.StartupPath & "\Samples\01Access\"
         Try
-            Process.Start("explorer.exe", path)
+            Process.Start("explorer.exe", path.Replace("\", "/"))
         Catch
             Beep()
             ' Any exception from starting Explorer is reported as a missing directory.
@@ -218,7 +220,7 @@ Public Class frmBase
         Dim path As String
         path = Application.StartupPath & "\Samples\03WebForm\"
         Try
-            Process.Start("explorer.exe", path)
+            Process.Start("explorer.exe", path.Replace("\", "/"))
         Catch
             Beep()
             MessageBox.Show("Could not find the path " & path, "Missing directory", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -230,7 +232,7 @@ Public Class frmBase
         ' AppDomain BaseDirectory already ends with a separator, so no backslash is prefixed here.
         path = AppDomain.CurrentDomain.BaseDirectory & "Samples\02WinForm\"
         Try
-            Process.Start("explorer.exe", path)
+            Process.Start("explorer.exe", path.Replace("\", "/"))
         Catch
             Beep()
             MessageBox.Show("Could not find the path " & path, "Missing directory", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -267,6 +269,6 @@ Public Class frmBase
 
     Private Sub MenuItem7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem7.Click
         ' The user guide opens in the default browser, like the knowledge base item.
-        System.Diagnostics.Process.Start("http://www.vendor.example/SQLDeploy/UserGuide.aspx")
+        System.Diagnostics.Process.Start("xdg-open", "http://www.vendor.example/SQLDeploy/UserGuide.aspx")
     End Sub
 End Class

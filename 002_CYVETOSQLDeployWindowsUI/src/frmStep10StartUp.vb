@@ -107,14 +107,14 @@ Public Class frmStep10StartUp
 
     Private Sub cmdCheckUpdate_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCheckUpdate.Click
         ' Builds the updater path in the running assembly's folder by cutting Location at its last
-        ' backslash. If that file is absent, the product page opens in the default browser
+        ' separator. If that file is absent, the product page opens in the default browser
         ' instead.
-        Dim strPath As String = System.Reflection.Assembly.GetExecutingAssembly.Location.Substring(0, System.Reflection.Assembly.GetExecutingAssembly.Location.LastIndexOf("\")) & "\WiseUpdt.exe"
+        Dim strPath As String = System.Reflection.Assembly.GetExecutingAssembly.Location.Substring(0, System.Reflection.Assembly.GetExecutingAssembly.Location.LastIndexOf(System.IO.Path.DirectorySeparatorChar)) & "\WiseUpdt.exe"
 
         If System.IO.File.Exists(strPath) Then
             System.Diagnostics.Process.Start(strPath)
         Else
-            System.Diagnostics.Process.Start("http://www.deploytools.example/sqldeploy/")
+            System.Diagnostics.Process.Start("xdg-open", "http://www.deploytools.example/sqldeploy/")
         End If
     End Sub
 
@@ -143,7 +143,7 @@ Public Class frmStep10StartUp
     End Function
 
     Private Sub LinkLabel2_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel2.LinkClicked
-        System.Diagnostics.Process.Start("http://www.deploytools.example/sqldeploy/")
+        System.Diagnostics.Process.Start("xdg-open", "http://www.deploytools.example/sqldeploy/")
     End Sub
 
 #End Region

@@ -126,6 +126,6 @@ Public Class frmStep30RunMode
     ''' Opens the user guide page through the system's default handler.
     ''' </summary>
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llbzsDataVersionLink.LinkClicked
-        System.Diagnostics.Process.Start("http://www.vendor.example/sqldeploy/UserGuide.aspx#SavingXmlAndSqlFiles")
+        System.Diagnostics.Process.Start("xdg-open", "http://www.vendor.example/sqldeploy/UserGuide.aspx#SavingXmlAndSqlFiles")
     End Sub
 End Class

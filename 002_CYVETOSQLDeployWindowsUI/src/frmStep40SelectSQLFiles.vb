@@ -97,6 +97,9 @@ Public Class frmStep40SelectSQLFiles
         ' Once registered, every change to any SQLFiles column, including those made by
         ' FillDataSet, refreshes the run count and the Next button.
         AddHandler SqlFilesDataSet1.SQLFiles.ColumnChanged, New System.Data.DataColumnChangeEventHandler(AddressOf ColumnChangeEvent)
+        ' Mono's bool column starts as if editing row 0 unchecked, and keeps its own copy of the
+        ' cell it edits, shown and written back later: here and after each fill, drop that edit.
+        dgSQLScriptFiles.EndEdit(DataGridBoolColumn1, dgSQLScriptFiles.CurrentRowIndex, True)
     End Sub
 
     Public Sub LoadForm()
@@ -282,9 +285,12 @@ Public Class frmStep40SelectSQLFiles
                     ' The write goes to the bound dataset row, which also raises
                     ' ColumnChanged.
                     dgSQLScriptFiles.Item(myHitTestInfo.Row, myHitTestInfo.Column) = Not CBool(dgSQLScriptFiles.Item(myHitTestInfo.Row, myHitTestInfo.Column))
+                    ' Drops Mono's copy of the edited cell (see OnLoad), so the grid keeps this value.
+                    dgSQLScriptFiles.EndEdit(DataGridBoolColumn1, myHitTestInfo.Row, True)
                     UpdateFileRunCount()
                     ' Turns Reset on when any file in the finder differs from its default;
                     ' nothing here turns it off again.
+                    Me.mfileFinder.FillFromDataSet(Me.SqlFilesDataSet1)
                     For Each objFileFound In Me.mfileFinder
                         If objFileFound.IsEnabled <> objFileFound.IsEnabledDefault Then
                             Me.btnDefaultFiles.Enabled = True
@@ -301,6 +307,7 @@ Public Class frmStep40SelectSQLFiles
         ' Pushes the finder's state into the dataset and then refreshes the count, keeping the
         ' label and the Next button in step with the grid.
         Me.mfileFinder.FillDataSet(Me.SqlFilesDataSet1)
+        dgSQLScriptFiles.EndEdit(DataGridBoolColumn1, dgSQLScriptFiles.CurrentRowIndex, True)
         UpdateFileRunCount()
     End Sub
 
@@ -325,6 +332,6 @@ Public Class frmStep40SelectSQLFiles
 
     Private Sub llTransaction_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llTransaction.LinkClicked
         ' Opens the help page in the system's default handler for web addresses.
-        System.Diagnostics.Process.Start("http://www.vendor.example/KB/KB.asp?KBID=Q722325")
+        System.Diagnostics.Process.Start("xdg-open", "http://www.vendor.example/KB/KB.asp?KBID=Q722325")
     End Sub
 End Class

@@ -368,6 +368,8 @@ Friend Class frmStep60ValidateConnection
             Application.DoEvents()
             FillInComboBox(strServerList, ctlServer)
             SetSelectedOnDropDown(ctlServer, Loader.gsettings.GetValueFromConnectionString("Data Source"))
+            ' Mono opens no list for a click on an empty combo: open it now that it is filled.
+            ctlServer.DroppedDown = True
         End If
     End Sub
 
@@ -380,7 +382,7 @@ Friend Class frmStep60ValidateConnection
 
     Private Sub cmdRulesLink_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles cmdRulesLink.LinkClicked
         ' Opens a fixed address with the shell's default handler.
-        System.Diagnostics.Process.Start("http://www.vendor.example/Methodology/RulesToBetterInterfaces.aspx#DatabaseSettingsUdl")
+        System.Diagnostics.Process.Start("xdg-open", "http://www.vendor.example/Methodology/RulesToBetterInterfaces.aspx#DatabaseSettingsUdl")
     End Sub
 
     ''' <summary>
@@ -393,7 +395,7 @@ Friend Class frmStep60ValidateConnection
 
     Private Sub lnkPoolingInfo_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkPoolingInfo.LinkClicked
         ' The target address is kept in the link's Tag.
-        System.Diagnostics.Process.Start(Me.lnkPoolingInfo.Tag.ToString())
+        System.Diagnostics.Process.Start("xdg-open", Me.lnkPoolingInfo.Tag.ToString())
     End Sub
 
 End Class

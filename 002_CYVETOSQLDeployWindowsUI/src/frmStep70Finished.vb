@@ -201,6 +201,13 @@ Friend Class frmStep70Finished
         Cursor.Current = Cursors.Default
         System.Windows.Forms.Application.DoEvents()
         If e.IsSuccess = False Then
+            ' ReconcileScripts reports a database that differs from its scripts with no error
+            ' details (no file): ExamDiff has listed the differences by then.
+            If e.ErrorStructure.File Is Nothing Then
+                Beep()
+                MessageBox.Show("The database differs from the selected SQL scripts." & vbCrLf & "ExamDiff has listed the differences.", "Reconcile", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
+            End If
             Dim commandText As String = e.ErrorStructure.ErrorCmdText
             ' Long commands are shortened for the dialog. A 1000-character command shows its first
             ' 300 characters followed by "...".

@@ -195,7 +195,8 @@ Partial Friend Class zsfrmStatus
 
         'Stops the form from closing so we can re-use it
         'between several files.
-        If Not mIsCancelled Then
+        ' Once the exit is confirmed (Application.Exit raises Closing for every form), it closes.
+        If Not mIsCancelled And Not m_bolConfirmAsked Then
             ' A first close from the title bar becomes a hide and counts as a cancel; with the
             ' flag now set, the next close goes through and the form is disposed.
             Me.Hide()
