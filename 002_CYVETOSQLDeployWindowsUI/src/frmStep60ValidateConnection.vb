@@ -386,11 +386,17 @@ Friend Class frmStep60ValidateConnection
     End Sub
 
     ''' <summary>
-    ''' The "..." button's handler was not in the given code; an OLE DB Data Link (UDL) dialog is a
-    ''' Windows component that is not available here, so the user is told to type the string.
+    ''' Opens the OLE DB Data Link Properties dialog on the connection string with the SQL Server
+    ''' OLE DB provider. On OK the edited string goes back into the box without its Provider part,
+    ''' which SqlClient refuses; on Cancel nothing changes.
     ''' </summary>
     Private Sub btnUDL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        MessageBox.Show("The Data Link dialog is not available here: please type the connection string.", "Connection", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Dim dataLinks As Object = CreateObject("DataLinks")
+        Dim connection As Object = CreateObject("ADODB.Connection")
+        connection.ConnectionString = "Provider=SQLOLEDB.1;" & Me.ctlConnection.Text
+        If dataLinks.PromptEdit(connection) Then
+            Me.ctlConnection.Text = System.Text.RegularExpressions.Regex.Replace(connection.ConnectionString, "(^|;)\s*Provider\s*=[^;]*", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase).TrimStart(";"c)
+        End If
     End Sub
 
     Private Sub lnkPoolingInfo_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkPoolingInfo.LinkClicked

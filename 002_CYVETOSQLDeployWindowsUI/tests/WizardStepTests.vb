@@ -4,7 +4,8 @@ Imports System.Data.SqlClient
 ''' <summary>
 ''' The wizard's steps driven through their own LoadForm and OnNext on Loader's globals, against
 ''' the SQL Server stand-in on (local). Message boxes are answered by a timer on the test thread
-''' (it ticks inside the box's modal loop), which records each box's caption and text.
+''' (it ticks inside the box's modal loop), which records each box's caption and text; it also fills
+''' and closes the Data Link dialog.
 ''' </summary>
 <TestFixture()> _
 Public Class WizardStepTests
@@ -13,6 +14,8 @@ Public Class WizardStepTests
     Private mFolder As String = Path.Combine(Path.GetTempPath(), "WizardStepTests")
     Private mShown As New List(Of String)
     Private WithEvents mCloser As Timer
+    ' The database name to type in the Data Link dialog before OK; Nothing: Cancel it.
+    Private mNewDatabase As String
 
     <TestFixtureSetUp()> _
     Public Sub CreateDatabase()
@@ -50,6 +53,7 @@ Public Class WizardStepTests
         Loader.gsettings.XMLFileInfo = New FileInfo(Path.Combine(mFolder, "test.sdproj"))
         Loader.gsqlFiles = New SQLFileCollection
         mShown.Clear()
+        mNewDatabase = Nothing
         mCloser = New Timer With {.Interval = 50}
         mCloser.Start()
     End Sub
@@ -69,6 +73,14 @@ Public Class WizardStepTests
             If box.GetType().Name = "MessageBoxForm" AndAlso box.Visible Then
                 mShown.Add(box.Text & ": " & CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)))
                 box.DialogResult = DialogResult.OK
+                Exit For
+            ElseIf box.Text = "Data Link Properties" AndAlso box.Visible Then
+                For Each field As Control In box.Controls
+                    If mNewDatabase IsNot Nothing AndAlso field.Text = "WizardTestDB" Then field.Text = mNewDatabase
+                Next
+                For Each field As Control In box.Controls
+                    If field.Text = If(mNewDatabase Is Nothing, "Cancel", "OK") Then CType(field, Button).PerformClick()
+                Next
                 Exit For
             End If
         Next
@@ -145,6 +157,19 @@ Public Class WizardStepTests
         NextOn(step60)
         Assert.AreEqual(7, Loader.gsettings.TimeOut)
         Assert.AreEqual("1", frmStep70Finished.FrmLogon.lblNumberOfFiles.Text)
+    End Sub
+
+    <Test()> _
+    Public Sub DataLinkDialogEditsTheConnectionString()
+        Dim step60 As frmStep60ValidateConnection = frmStep60ValidateConnection.FrmLogon
+        step60.LoadForm()
+        step60.Show()
+        step60.btnUDL.PerformClick()
+        Assert.AreEqual(Server & "WizardTestDB", step60.ctlConnection.Text, "Cancel changes nothing")
+        mNewDatabase = "OtherDB"
+        step60.btnUDL.PerformClick()
+        step60.Hide()
+        Assert.AreEqual(Server & "OtherDB", step60.ctlConnection.Text)
     End Sub
 
     <Test()> _
