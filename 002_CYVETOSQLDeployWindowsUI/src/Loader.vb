@@ -185,10 +185,17 @@ Module Loader
 
             If result = DialogResult.Yes Then
                 ' The flag is set only around this second load, so later loads do not convert
-                ' again.
+                ' again. A file that cannot be converted is reported and ends startup.
                 gsettings.ShouldConvertFile = True
-                gsettings.LoadFromCommandLineArgs(True)
-                gsettings.ShouldConvertFile = False
+                Try
+                    gsettings.LoadFromCommandLineArgs(True)
+                Catch exConvert As Exception
+                    Beep()
+                    Windows.Forms.MessageBox.Show(exConvert.Message, "File Version", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    Return False
+                Finally
+                    gsettings.ShouldConvertFile = False
+                End Try
             Else
                 ' Declining the conversion ends startup.
                 Return False
@@ -491,8 +498,8 @@ Module Loader
 
 #Region "Aboout reference..."
     ''' <summary>
-    ''' Builds the same registration object as the startup check, with the same version number,
-    ''' only to show its About box.
+    ''' Builds the same registration object as the startup check, with the version number read
+    ''' in any culture as written (2.1), only to show its About box.
     ''' </summary>
     Public Sub About()
         Dim objRegistration As CYVETO.Registration2003.Registration
@@ -500,7 +507,7 @@ Module Loader
         Dim objUpgrader As New DatabaseUpgrader
         Dim dblVersionNumber As Double = Convert.ToDouble(objUpgrader.BusinessVersion.Major.ToString() & _
              "." & _
-                objUpgrader.BusinessVersion.Minor.ToString())
+                objUpgrader.BusinessVersion.Minor.ToString(), Globalization.CultureInfo.InvariantCulture)
 
 
         objRegistration = _

@@ -135,6 +135,7 @@ Public Class frmBase
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
         'Set the location and size of the current form before loading
         Loader.GetFormLocationSizeAll(Me)
+        MyBase.OnLoad(e)
     End Sub
 
     ''' <summary>

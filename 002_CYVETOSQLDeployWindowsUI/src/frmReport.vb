@@ -48,8 +48,8 @@ Friend Class frmReport
 	
 	''' <summary>
 	''' Shows the path first, then reads the file line by line into a buffer, putting a CRLF before
-	''' each line. ctlReport is filled only after a full read. On any open or read error, ctlReport
-	''' stays empty and a message box shows the error.
+	''' each line. ctlReport is filled only after a full read, and True is returned. On any open or
+	''' read error, ctlReport stays empty, a message box shows the error and False is returned.
 	''' </summary>
 	Public Function bolPreviewSQLFile(ByRef strFilePath As String) As Boolean
 
@@ -71,6 +71,7 @@ Friend Class frmReport
 			
 			f.Close()
             ctlReport.Text = strResult.ToString
+            bolPreviewSQLFile = True
 		Catch ex As Exception
 			Beep()
 			MessageBox.Show("Error: " & CStr(Err.Number) & " " & Err.Description, "bolPreviewSQLFile", MessageBoxButtons.OK, MessageBoxIcon.Error)

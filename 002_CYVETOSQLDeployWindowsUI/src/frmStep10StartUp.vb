@@ -126,8 +126,11 @@ Public Class frmStep10StartUp
         Dim returnVersion As New Version(1, 1)
 
         Try
-            Dim strMDAC As String = Microsoft.Win32.Registry.LocalMachine.OpenSubKey( _
-                    "SOFTWARE\Microsoft\DataAccess").GetValue("FullInstallVer", "0.0").ToString.Trim()
+            Dim strMDAC As String
+            Using keyDataAccess As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey( _
+                    "SOFTWARE\Microsoft\DataAccess")
+                strMDAC = keyDataAccess.GetValue("FullInstallVer", "0.0").ToString.Trim()
+            End Using
 
             Dim iMajVer As Integer = Convert.ToInt32(strMDAC.Substring(0, strMDAC.IndexOf(".")))
             ' Only the one character after the first dot becomes the minor number, so

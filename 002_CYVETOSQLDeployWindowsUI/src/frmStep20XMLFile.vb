@@ -49,8 +49,6 @@ Partial Public Class frmStep20XMLFile
         MyBase.OnLoad(e)
         FillTitleDescription()
 
-        MyBase.OnLoad(e)
-
         'this is how we preset the values for ini file path
         If (gsettings.XMLFileInfo IsNot Nothing) Then
             rdoExistingXML.Checked = True
@@ -138,7 +136,7 @@ Partial Public Class frmStep20XMLFile
             ' CreateDirectory also builds any missing parent folders, so a new file may go in a
             ' folder that does not exist yet.
             Dim strPath As String = Path.GetDirectoryName(strXML)
-            If Not Directory.Exists(strPath) Then
+            If strPath <> "" AndAlso Not Directory.Exists(strPath) Then
                 Directory.CreateDirectory(strPath)
             End If
             gsettings.CreateXMLFile(New FileInfo(strXML))

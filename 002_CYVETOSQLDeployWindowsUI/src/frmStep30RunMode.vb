@@ -42,7 +42,6 @@ Public Class frmStep30RunMode
         MyBase.OnLoad(e)
         'reset labels for title and description
         FillTitleDescription()
-        MyBase.OnLoad(e)
 
         ' All buttons are cleared first, so a mode matching no case leaves none checked, which
         ' OnNext then treats as single file.

@@ -159,7 +159,7 @@ Friend Class frmStep40SelectOneFile
             gsqlFiles.Add(New SQLFile(file))
 
             ' This step is hidden before the script-type step is loaded and handed to the base
-            ' navigation.
+            ' navigation; it shows again when that fails.
             Me.Hide()
 
             Dim step5 As frmStep50ScriptType
@@ -172,6 +172,7 @@ Friend Class frmStep40SelectOneFile
             Beep()
             MsgBox("Error: " & Err.Number & " " & Err.Description)
             btnNext.Enabled = True
+            Me.Show()
         End Try
 
         btnNext.Enabled = True

@@ -67,7 +67,7 @@ Public Class frmStep40SelectSQLFiles
             Exit Sub
         End If
 
-        If gsqlFiles.Item(0).GetDatabaseName.Length < 0 Then
+        If gsqlFiles.Item(0).GetDatabaseName.Length = 0 Then
             gsettings.IsNewDatabase = False
         End If
 

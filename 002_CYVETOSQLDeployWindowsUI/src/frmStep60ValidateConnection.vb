@@ -234,8 +234,10 @@ Friend Class frmStep60ValidateConnection
                     Dim strConn As String
                     strDatabaseName = Loader.gsqlFiles(0).GetDatabaseName()
                     strConn = Loader.gsettings.Connection & ";Initial Catalog=" & strDatabaseName
+                    Dim settingsCatalog As New CYVETO.SQLDeploy.Business.Settings
+                    settingsCatalog.Connection = strConn
 
-                    If Not Loader.gsettings.IsConnectionValid(False, 5) Then
+                    If Not settingsCatalog.IsConnectionValid(False, 5) Then
                         Beep()
                         MessageBox.Show("The database '" & strDatabaseName & "' was not found on this server. This database needs to exist so you can run Reconcile Script Mode.", "Validation", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Cursor = Cursors.Default

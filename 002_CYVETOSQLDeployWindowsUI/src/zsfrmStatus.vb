@@ -160,8 +160,8 @@ Partial Friend Class zsfrmStatus
 		Dim lngPercentValue As Double
 		
 		'The percentage value needs to be calculated from the
-        'PercentValue and PercentTotal property
-        lngPercentValue = (Me.mlngPercentValue / Me.mlngPercentTotal) * 100
+        'PercentValue and PercentTotal property; a total of 0 shows 0%
+        If Me.mlngPercentTotal <> 0 Then lngPercentValue = (Me.mlngPercentValue / Me.mlngPercentTotal) * 100
 		' The label truncates but the bar rounds: a value of 2 against a total of 3 gives 66.67,
 		' so the label reads 66% while CInt puts the bar at 67.
 		Me.lblPercentAmount.Text = Int(lngPercentValue) & "%"

@@ -74,6 +74,10 @@ Public Class WizardStepTests
                 mShown.Add(box.Text & ": " & CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)))
                 box.DialogResult = DialogResult.OK
                 Exit For
+            ElseIf box.Text.StartsWith("About ") AndAlso box.Visible Then
+                mShown.Add(box.Controls(0).Text)
+                box.DialogResult = DialogResult.OK
+                Exit For
             ElseIf box.Text = "Data Link Properties" AndAlso box.Visible Then
                 For Each field As Control In box.Controls
                     If mNewDatabase IsNot Nothing AndAlso field.Text = "WizardTestDB" Then field.Text = mNewDatabase
@@ -101,6 +105,8 @@ Public Class WizardStepTests
         Next
         Assert.AreEqual("v01.sql=False v02.sql=False v03.sql=True v04.sql=True ", shown)
         Assert.AreEqual("2 file(s) to run", step40.lblFileRunCount.Text)
+        Assert.IsTrue(frmReport.DefInstance.bolPreviewSQLFile(Path.Combine(mFolder, "v03.sql")), "Preview reads the file")
+        StringAssert.Contains("CREATE TABLE v03", frmReport.DefInstance.ctlReport.Text)
         Assert.AreEqual("v02.sql", Loader.gstrLastScriptRun)
         Assert.IsEmpty(mShown, "A valid connection shows no notice")
     End Sub
@@ -157,6 +163,53 @@ Public Class WizardStepTests
         NextOn(step60)
         Assert.AreEqual(7, Loader.gsettings.TimeOut)
         Assert.AreEqual("1", frmStep70Finished.FrmLogon.lblNumberOfFiles.Text)
+    End Sub
+
+    <Test()> _
+    Public Sub ReconcileOnANewServerConnectionNeedsTheDatabase()
+        File.WriteAllText(Path.Combine(mFolder, "missing.sql"), "CREATE DATABASE NoSuchDatabase" & vbCrLf & "GO" & vbCrLf)
+        Loader.gsqlFiles.Add(New SQLFile(New FileInfo(Path.Combine(mFolder, "missing.sql"))))
+        Loader.gsettings.Mode = UserModeEnum.ReconcileMode
+        Loader.gsettings.IsNewDatabase = True
+        Dim step60 As frmStep60ValidateConnection = frmStep60ValidateConnection.FrmLogon
+        step60.LoadForm()
+        step60.rdoSQLPermissionsPassword.Checked = True
+        step60.ctlLogin.Text = "sa"
+        step60.ctlPassword.Text = "x"
+        step60.ctlServer.Text = "(local)"
+        NextOn(step60)
+        File.Delete(Path.Combine(mFolder, "missing.sql"))
+        StringAssert.StartsWith("Validation: The database 'NoSuchDatabase' was not found", mShown(0))
+    End Sub
+
+    <Test()> _
+    Public Sub StepFormsRaiseLoadOnce()
+        Dim step50 As New frmStep50ScriptType
+        Dim loads As Integer = 0
+        AddHandler step50.Load, Sub() loads += 1
+        step50.Show()
+        step50.Hide()
+        Assert.AreEqual(1, loads)
+    End Sub
+
+    <Test()> _
+    Public Sub StatusFormShowsAZeroTotal()
+        Using status As New zsfrmStatus
+            status.PercentTotal = 0
+            Assert.AreEqual("0%", status.lblPercentAmount.Text)
+        End Using
+    End Sub
+
+    <Test()> _
+    Public Sub AboutShowsTheVersionInACommaCulture()
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Loader.About()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        StringAssert.Contains("Version 2.1" & vbLf, mShown(0))
     End Sub
 
     <Test()> _
