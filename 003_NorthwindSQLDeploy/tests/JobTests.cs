@@ -99,6 +99,12 @@ namespace NorthwindSQLDeploy.Tests
 			return b.Post(fields.ToArray());
 		}
 
+		/// <summary>The page shown in b, in a browser whose session has expired.</summary>
+		static Browser Expired(Browser b)
+		{
+			return new Browser { Url = b.Url, Page = b.Page };
+		}
+
 		static void DropIfPresent()
 		{
 			var b = new Browser().Get("Drop/").SignIn(false);
@@ -141,8 +147,13 @@ namespace NorthwindSQLDeploy.Tests
 		public void Reset()
 		{
 			UpToDate();
-			var b = new Browser().Get("Reset/").SignIn(false);
+			var b = new Browser().Get("Reset/");
+			b.Post("server", b.Server, "loginMethod", "Windows login", "btnTestConnection", "Test Connection");
+			StringAssert.Contains("pass.gif", b.Page);
+			StringAssert.DoesNotContain("fail.gif", b.Page);
+			b = new Browser().Get("Reset/").SignIn(false);
 			StringAssert.Contains("DELETE FROM", b.Page);
+			StringAssert.EndsWith("ResetBackend02.aspx", Expired(b).Post("Button1", "Reset").Url.AbsolutePath, "An expired session goes back to the server page");
 			StringAssert.Contains("was resetted Successfully", b.Post("Button1", "Reset").Page);
 		}
 
@@ -152,6 +163,7 @@ namespace NorthwindSQLDeploy.Tests
 			UpToDate();
 			var b = new Browser().Get("Drop/").SignIn(false);
 			StringAssert.Contains("DROP DATABASE", b.Page);
+			StringAssert.EndsWith("DropBackend02.aspx", Expired(b).Post("Button1", "Drop").Url.AbsolutePath, "An expired session goes back to the server page");
 			StringAssert.Contains("was dropped Successfully", b.Post("Button1", "Drop").Page);
 			StringAssert.Contains("does not exist on server", new Browser().Get("Check/").SignIn(false).Page);
 		}

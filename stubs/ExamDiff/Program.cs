@@ -35,7 +35,7 @@ class Program
 		foreach (Difference d in differences)
 		{
 			if (d == null) continue;
-			report.AppendFormat("{0} at line {1}", d.DifferenceType, d.Index1).AppendLine();
+			report.AppendFormat("{0} at line {1}", d.DifferenceType, d.Index1 + 1).AppendLine();
 			AppendLines(report, "< ", d.Value1);
 			AppendLines(report, "> ", d.Value2);
 		}

@@ -96,6 +96,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend
 			// Blocks the request until the tool exits, so the tool has finished writing the script
 			// file before the method returns.
 			ret.WaitForExit();
+			ret.Dispose();
 
 			Response.Write("&nbsp; Done. ");
 			Response.Flush();
@@ -119,8 +120,8 @@ namespace NorthwindSQLDeploy.zsValidate.Backend
 			{
 				// Every match is replaced with item=value; and a ';' is added even where the old
 				// value ended the string. Example: "User ID=a;Password=b" with Password set to c
-				// gives "User ID=a;Password=c;".
-				return myRegex.Replace(connectionString, String.Format(item+"={0};",itemValue));
+				// gives "User ID=a;Password=c;". A '$' in the value is doubled so it stays literal.
+				return myRegex.Replace(connectionString, String.Format(item+"={0};",itemValue.Replace("$", "$$")));
 			}
 			// An absent key is appended. This relies on the string already ending in ';', as every
 			// string from BuildSQLConnectionString does.

@@ -64,6 +64,7 @@ namespace NorthwindSQLDeploy.zsValidate.UpdateBackend
             p.StartInfo								= psi;
 			p.Start();
 			p.WaitForExit();
+			p.Dispose();
             // Scripter 2
 			Process p2								= new Process();
 			ProcessStartInfo psi2					= new ProcessStartInfo(strServerPath + "SCPTXFR.exe", "/s " + QuoteArgument(strServer2) + " /d " + QuoteArgument(strDatabaseName) + " /f " + QuoteArgument(strServerPath + strServer2 + ".sql") + " /p PASSWORD_PLACEHOLDER /A /H");
@@ -73,16 +74,18 @@ namespace NorthwindSQLDeploy.zsValidate.UpdateBackend
 			p2.StartInfo							= psi2;
 			p2.Start();
 			p2.WaitForExit();
+			p2.Dispose();
             // Find diffrences
 			System.IO.File.Delete(strServerPath+ "Diffrences.txt");
 
 			Process PCMP							= new Process();
-			ProcessStartInfo psiCMP					= new ProcessStartInfo(strServerPath + "ExamDiff.exe", QuoteArgument(strServerPath + strServer1 + ".sql") + " " + QuoteArgument(strServerPath + strServer2 + ".sql") + " /w /b /t /i /no /o:" + strServerPath + @"Diffrences.txt");
+			ProcessStartInfo psiCMP					= new ProcessStartInfo(strServerPath + "ExamDiff.exe", QuoteArgument(strServerPath + strServer1 + ".sql") + " " + QuoteArgument(strServerPath + strServer2 + ".sql") + " /w /b /t /i /no " + QuoteArgument("/o:" + strServerPath + "Diffrences.txt"));
 			psiCMP.CreateNoWindow					= true;
 			psiCMP.UseShellExecute					= false;
 			PCMP.StartInfo							= psiCMP;
 			PCMP.Start();
 			PCMP.WaitForExit();
+			PCMP.Dispose();
 
 									
 			// Check if the file got created

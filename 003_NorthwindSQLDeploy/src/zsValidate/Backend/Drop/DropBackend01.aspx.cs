@@ -69,6 +69,10 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Drop
 
 		private void Button1_Click(object sender, System.EventArgs e)
 		{
+			if(Session["ConnectionString"] == null)
+			{
+				Response.Redirect("./");
+			}
 			Settings settingsInformation = new Settings();
 			settingsInformation.Connection = Session["ConnectionString"].ToString();
 			settingsInformation.IsNewDatabase = false;
@@ -112,7 +116,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Drop
 
 		private void du_UpgradeDatabaseError(object sender, UpgradeDatabaseErrorArgs e)
 		{
-            Response.Write(Global.WebMessageBoxHtml("<b>Error occured while dropping Database</b>", e.ErrorException.Message, 15, false));
+            Response.Write(Global.WebMessageBoxHtml("<b>Error occured while dropping Database</b>", e.ErrorException.Message, 15, true));
 		}
 	}
 }

@@ -65,7 +65,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Drop
 			if(Session["ConnectionString"] != null)
 			{
 				conStr = Session["ConnectionString"].ToString();
-				server.SelectedValue = DBUtils.GetValueFromConnectionString(conStr,"Data Source");
+				server.SelectedIndex = Math.Max(0, server.Items.IndexOf(server.Items.FindByValue(DBUtils.GetValueFromConnectionString(conStr, "Data Source"))));
 				
 				if(DBUtils.GetValueFromConnectionString(conStr,"Integrated Security") == "SSPI")
 				{

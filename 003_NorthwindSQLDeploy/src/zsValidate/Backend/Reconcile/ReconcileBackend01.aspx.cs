@@ -44,14 +44,14 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Reconcile
 				sqlFileFinder.Fill(settingsInformation);
 				sqlFileFinder.SetEnabledOnAllFiles(true);
 
-				string dbName = sqlFileFinder.EnabledFiles()[0].GetDatabaseName();
+				string dbName = sqlFileFinder.EnabledFiles().Count > 0 ? sqlFileFinder.EnabledFiles()[0].GetDatabaseName() : "";
 				if(dbName == "")
 				{
 					errMsg.Text = "Your first script MUST contain a CREATE DATABASE statement. <br> Please change the SQL files.";
 					Image2.Visible = true;
 					btnNext.Enabled = false;
 				}
-				else if(dbName == "distribution" || dbName == "model" || dbName == "msdb" || dbName =="tempdb")
+				else if(dbName == "master" || dbName == "distribution" || dbName == "model" || dbName == "msdb" || dbName =="tempdb")
 				{
 					errMsg.Text = "You can't modify system database '" + dbName + "'!";
 					btnNext.Enabled = false;

@@ -75,6 +75,10 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Reset
 
 		private void Button1_Click(object sender, System.EventArgs e)
 		{
+			if (Session["ConnectionString"] == null) 
+			{
+				Response.Redirect("./");
+			}
 			Settings s						= new Settings();
 			s.Connection					= Session["ConnectionString"].ToString();
 			s.Connection					= DBUtils.SetValueInConnectionString(s.Connection, "Initial Catalog", Global.NorthwindSQLDeployDatabaseName);
@@ -116,7 +120,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Reset
 		// Called after an error has occured during an upgrade
 		private void du_UpgradeDatabaseError(object sender, UpgradeDatabaseErrorArgs e)
 		{
-			Response.Write(Global.WebMessageBoxHtml("<b>Error occured while Resetting Database</b>", Server.HtmlEncode(e.ErrorException.Message), 15, false));  
+			Response.Write(Global.WebMessageBoxHtml("<b>Error occured while Resetting Database</b>", Server.HtmlEncode(e.ErrorException.Message), 15, true));  
 		}
 
 	}

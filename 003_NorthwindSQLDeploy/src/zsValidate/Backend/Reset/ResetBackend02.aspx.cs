@@ -61,7 +61,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Reset
 			if (Session["ConnectionString"] != null)
 			{
 				conStr		= Session["ConnectionString"].ToString();
-				server.SelectedValue	= DBUtils.GetValueFromConnectionString(conStr, "Data Source");
+				server.SelectedIndex = Math.Max(0, server.Items.IndexOf(server.Items.FindByValue(DBUtils.GetValueFromConnectionString(conStr, "Data Source"))));
 				if (DBUtils.GetValueFromConnectionString(conStr, "Integrated Security") == "SSPI")
 				{
 					loginMethod.SelectedIndex		= 0;
@@ -191,11 +191,6 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Reset
 			{
 				ImageFail.Visible = true;
 				errMsg.Text = "Please select a server.";
-			}
-			else
-			{
-				ImageFail.Visible = true;
-				errMsg.Text = "";
 			}
 			
 			

@@ -81,7 +81,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Update
 			{
 				conStr = Session["ConnectionString"].ToString();
 	
-				server.SelectedValue = DBUtils.GetValueFromConnectionString(conStr, "Data Source");;
+				server.SelectedIndex = Math.Max(0, server.Items.IndexOf(server.Items.FindByValue(DBUtils.GetValueFromConnectionString(conStr, "Data Source"))));
 
 				// Windows login is index 0 and SQL login is index 1, matching the index checks in
 				// the other handlers.

@@ -414,10 +414,10 @@ namespace CYVETO.Framework.Utility.Diff
 		/// </summary>
 		private void SetRange(int a,int b,out int index,out int length)
 		{
-			// Both bounds are incremented before they are compared. Example: a 3, b 4 gives index
-			// 4, length 1. An empty side with a 3, b 2 gives index 3, length 0. Equal a and b give
-			// index a plus one, length 0.
-			if(++b>++a)
+			// The index is the array position of the first element and the length counts the
+			// elements. Example: a 3, b 4 gives index 3, length 2. An empty side with a 3, b 2
+			// gives index 3, length 0. Equal a and b give index a, length 1.
+			if(++b>a)
 			{
 				index=a;
 				length=b-a;
