@@ -189,9 +189,8 @@ namespace CYVETO.SQLDeploy.UnitTests
 			finally
 			{
 				conn.Close();
+				DropSSWSQLDEPLOYNorthWindSample();
 			}
-
-			DropSSWSQLDEPLOYNorthWindSample();
 		}
 
 		[Test()]
@@ -231,13 +230,12 @@ namespace CYVETO.SQLDeploy.UnitTests
 				conn.Close();
 			}
 
-			// Both sides are lowercased so the check does not depend on the letter case the
-			// creation script used.
-			Assert.AreEqual("SSWSQLDeployNorthwindSample".ToLower(), temp.ToLower(), "Database was not created correctly");
-
             Console.WriteLine("Dropping Database...");
 			DropSSWSQLDEPLOYNorthWindSample();
-			
+
+			// Both sides are lowercased so the check does not depend on the letter case the
+			// creation script used; checked after the drop, so a failure leaves no database.
+			Assert.AreEqual("SSWSQLDeployNorthwindSample".ToLower(), temp.ToLower(), "Database was not created correctly");
 		}
 
 
