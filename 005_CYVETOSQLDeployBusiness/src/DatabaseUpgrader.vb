@@ -273,7 +273,7 @@ Public Class DatabaseUpgrader
                 If dbName = "" Then Throw New Exception("In this mode, your first script MUST contain a CREATE DATABASE statement.")
 
                 ' If the script file has CREATE DATABASE.... in it, then warn them if it contains a system database (master, model, msdb or tempdb)
-                If dbName = "distribution" Or dbName = "model" Or dbName = "msdb" Or dbName = "tempdb" Then Throw New Exception("You can't modify system database '" & dbName & "'!")
+                If dbName = "master" Or dbName = "distribution" Or dbName = "model" Or dbName = "msdb" Or dbName = "tempdb" Then Throw New Exception("You can't modify system database '" & dbName & "'!")
             End If
 
             'Check that the settings are all in order and that there is something to update.......
