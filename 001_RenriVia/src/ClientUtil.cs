@@ -35,22 +35,30 @@ namespace RenriVia
 		{
 			//Get the current Database Version
 			SqlConnection cnn = new SqlConnection(strCnn);
-			cnn.Open();
-
-			SqlCommand cmdEval = new SqlCommand("SELECT ScriptFile FROM _zsDataVersion ORDER BY ChangeId DESC",cnn);
-			SqlDataReader reader;
-			reader = cmdEval.ExecuteReader();
 			string strCurrentDatabaseVersion = "";
-			// Only the first row is read, and the descending ChangeId order makes it the newest;
-			// an empty log leaves the current version empty.
-			if (reader.Read())
+			DirectoryInfo getDirectory;
+			// The connection is closed in the finally, also when the query or the path fails.
+			try
 			{
-				strCurrentDatabaseVersion = reader["ScriptFile"].ToString();
-			}
+				cnn.Open();
 
-			//Get the new database version from the SQL directory on this machine
-			DirectoryInfo getDirectory = new DirectoryInfo(strSQLScriptPath);
-			cnn.Close();
+				SqlCommand cmdEval = new SqlCommand("SELECT ScriptFile FROM _zsDataVersion ORDER BY ChangeId DESC",cnn);
+				SqlDataReader reader;
+				reader = cmdEval.ExecuteReader();
+				// Only the first row is read, and the descending ChangeId order makes it the newest;
+				// an empty log leaves the current version empty.
+				if (reader.Read())
+				{
+					strCurrentDatabaseVersion = reader["ScriptFile"].ToString();
+				}
+
+				//Get the new database version from the SQL directory on this machine
+				getDirectory = new DirectoryInfo(strSQLScriptPath);
+			}
+			finally
+			{
+				cnn.Close();
+			}
 		
 			ArrayList LastVersion = new ArrayList();
 			foreach (FileInfo file in getDirectory.GetFiles("*.sql")) 

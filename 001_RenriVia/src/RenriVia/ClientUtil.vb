@@ -52,29 +52,30 @@ Namespace RenriVia.RenriVia
 
 
         Dim dbCnn As New SqlConnection(Me.strCnn)
-
-        dbCnn.Open()
-
-
-        ' get latest sql file in _ZSDataversion table
-        Dim cmdSelect As New SqlClient.SqlCommand("SELECT ScriptFile FROM _zsDataVersion ORDER BY ChangeId DESC", dbCnn)
-        Dim srdLatestFiles As SqlClient.SqlDataReader = cmdSelect.ExecuteReader
-
-
         Dim strCurrentFileLoc As String = ""
-
-        ' Only the first row is read, which the DESC order makes the highest ChangeId. An empty
-        ' table leaves this blank, so any script file counts as different.
-        If srdLatestFiles.Read Then
-            strCurrentFileLoc = srdLatestFiles("ScriptFile").ToString
-        End If
-
-        ' get latest sql file in Me directory
         Dim diScripts As DirectoryInfo
         Dim fiFile As FileInfo
 
-        diScripts = New DirectoryInfo(Me.strSQLScriptPath)
-        dbCnn.Close()
+        ' The connection is closed in the Finally, also when the query or the path fails.
+        Try
+            dbCnn.Open()
+
+
+            ' get latest sql file in _ZSDataversion table
+            Dim cmdSelect As New SqlClient.SqlCommand("SELECT ScriptFile FROM _zsDataVersion ORDER BY ChangeId DESC", dbCnn)
+            Dim srdLatestFiles As SqlClient.SqlDataReader = cmdSelect.ExecuteReader
+
+            ' Only the first row is read, which the DESC order makes the highest ChangeId. An empty
+            ' table leaves this blank, so any script file counts as different.
+            If srdLatestFiles.Read Then
+                strCurrentFileLoc = srdLatestFiles("ScriptFile").ToString
+            End If
+
+            ' get latest sql file in Me directory
+            diScripts = New DirectoryInfo(Me.strSQLScriptPath)
+        Finally
+            dbCnn.Close()
+        End Try
 
         Dim alFiles As New ArrayList
 
