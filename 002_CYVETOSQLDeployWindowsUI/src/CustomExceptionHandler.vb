@@ -24,7 +24,8 @@ Public Class CustomExceptionHandler
             Catch ex As Exception
             End Try
 
-            If Not e Is Nothing AndAlso e.FileName = "ADODB" Then
+            ' An assembly's FileName is its display name, "ADODB, Version=...".
+            If Not e Is Nothing AndAlso Split(e.FileName, ",")(0) = "ADODB" Then
                 Beep()
                 MessageBox.Show("Please Install MDAC 2.7 to get this feature", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 ' Returns without reaching Application.Exit, so the application keeps running

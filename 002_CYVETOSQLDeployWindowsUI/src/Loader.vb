@@ -360,6 +360,8 @@ Module Loader
         1)
 
         e.Graphics.DrawLine(myPen1, pntStart, pntEnd)
+        myPen.Dispose()
+        myPen1.Dispose()
 
     End Sub
 
@@ -392,10 +394,12 @@ Module Loader
             longScreenWidth = Screen.PrimaryScreen.Bounds.Width
             sngFactor = 1028 / longScreenWidth
             longTitleBarWidth = frm.Width
-            longWidthOfSpace = CInt(Graphics.FromHwnd(frm.Handle).MeasureString(Space(1), frm.Font).Width)
-            longwwwWidth = CInt(Graphics.FromHwnd(frm.Handle).MeasureString(strTitle & " ", frm.Font).Width)
+            Dim grfTitle As Graphics = Graphics.FromHwnd(frm.Handle)
+            longWidthOfSpace = CInt(grfTitle.MeasureString(Space(1), frm.Font).Width)
+            longwwwWidth = CInt(grfTitle.MeasureString(strTitle & " ", frm.Font).Width)
             ' longScreenWidth is reused here to hold the pixel width of the site text.
-            longScreenWidth = CInt(Graphics.FromHwnd(frm.Handle).MeasureString("www.vendor.example", frm.Font).Width)
+            longScreenWidth = CInt(grfTitle.MeasureString("www.vendor.example", frm.Font).Width)
+            grfTitle.Dispose()
             ' Example: a form 600 wide, title 200, site text 150 and a 4-pixel space give
             ' (600-200-150)/4 = 62.5, which CInt rounds to 62 spaces.
             longNoOfSpaces = CInt((longTitleBarWidth - longwwwWidth - longScreenWidth) / longWidthOfSpace)
@@ -414,9 +418,9 @@ Module Loader
                 longMargin = 15
             End If
 
-            ' The margin is subtracted from the space count. If the result is negative, Space
-            ' throws and the caption is left as it was.
-            If longNoOfSpaces > 0 Then
+            ' The margin is subtracted from the space count; without room for it, the site text
+            ' follows the title after one space.
+            If longNoOfSpaces > longMargin Then
                 strNewString = strTitle & " " & Space(longNoOfSpaces - longMargin) & "www.vendor.example"
             Else
                 strNewString = strTitle & " " & "www.vendor.example"

@@ -56,10 +56,10 @@ Friend Class frmReport
 		ctlReport.Text = ""
 		ctlPath.Text = strFilePath
 		
+		Dim f As System.IO.StreamReader
 		Try
             Dim strResult As New Text.StringBuilder
             Dim strLine As String
-			Dim f As System.IO.StreamReader 				
 			
 			ctlReport.Text = ""
 			f = New System.IO.StreamReader(System.IO.File.OpenRead(strFilePath))
@@ -69,13 +69,13 @@ Friend Class frmReport
                 strResult.Append(vbCrLf & strLine)
 			Loop Until strLine Is Nothing
 			
-			f.Close()
             ctlReport.Text = strResult.ToString
             bolPreviewSQLFile = True
 		Catch ex As Exception
 			Beep()
 			MessageBox.Show("Error: " & CStr(Err.Number) & " " & Err.Description, "bolPreviewSQLFile", MessageBoxButtons.OK, MessageBoxIcon.Error)
 		Finally
+			If Not f Is Nothing Then f.Close()
 		End Try
 	End Function
 	

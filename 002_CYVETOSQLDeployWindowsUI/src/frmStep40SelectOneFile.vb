@@ -79,12 +79,12 @@ Friend Class frmStep40SelectOneFile
         Me.dlgOpenFile.Title = "Select SQL File (*.sql)"
         Me.dlgOpenFile.ShowReadOnly = False
         Me.dlgOpenFile.Filter = "SQL Script Files (*.sql)|*.sql"
-        ' Whatever the text box holds, including a full file path, becomes the dialog's starting
+        ' The text box's folder, or the folder of the file it names, is the dialog's starting
         ' folder.
         Me.dlgOpenFile.InitialDirectory = Me.ctlFileSQL.Text
-        Me.dlgOpenFile.ShowDialog()
-        ' The text box is overwritten only when the dialog ends with a non-empty file name.
-        If Not Me.dlgOpenFile.FileName = vbNullString Then
+        If File.Exists(Me.ctlFileSQL.Text) Then Me.dlgOpenFile.InitialDirectory = Path.GetDirectoryName(Me.ctlFileSQL.Text)
+        ' The text box is overwritten only when the dialog ends with OK and a non-empty file name.
+        If Me.dlgOpenFile.ShowDialog() = DialogResult.OK AndAlso Not Me.dlgOpenFile.FileName = vbNullString Then
             Me.ctlFileSQL.Text = Me.dlgOpenFile.FileName
         End If
     End Sub
@@ -172,6 +172,7 @@ Friend Class frmStep40SelectOneFile
             Beep()
             MsgBox("Error: " & Err.Number & " " & Err.Description)
             btnNext.Enabled = True
+            Me.Cursor = Cursors.Default
             Me.Show()
         End Try
 

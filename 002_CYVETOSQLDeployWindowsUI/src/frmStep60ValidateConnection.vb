@@ -253,7 +253,7 @@ Friend Class frmStep60ValidateConnection
             End If
             Loader.gsettings.CanTurnOnMSDE = Me.ctlMSDE.CheckState
             ' CShort rounds, so "7.6" becomes 8. Text above 32767 makes CShort throw; the outer
-            ' Catch then only resets the cursor, and the page stays without a message.
+            ' Catch then resets the cursor and shows the error, and the page stays.
             Loader.gsettings.TimeOut = CShort(System.Math.Abs(CShort(Me.ctlTimeOut.Text)))
 
             Try
@@ -294,6 +294,8 @@ Friend Class frmStep60ValidateConnection
 
         Catch eX As Exception
             Cursor = Cursors.Default
+            Beep()
+            MsgBox("Error: " & Err.Number & " " & Err.Description)
         End Try
         Cursor = Cursors.Default
     End Sub
@@ -376,10 +378,11 @@ Friend Class frmStep60ValidateConnection
     End Sub
 
     Private Sub ctlConnection_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ctlConnection.TextChanged
-        ' Both labels are read from the saved settings, not from the text box, so they show the
-        ' connection last stored in Loader.gsettings.
-        Me.ctlServerName.Text = Loader.gsettings.GetValueFromConnectionString("Data Source")
-        Me.ctlDatabaseName.Text = Loader.gsettings.GetValueFromConnectionString("Initial Catalog")
+        ' Both labels are read from the connection typed in the text box.
+        Dim settingsTyped As New CYVETO.SQLDeploy.Business.Settings
+        settingsTyped.Connection = Me.ctlConnection.Text
+        Me.ctlServerName.Text = settingsTyped.GetValueFromConnectionString("Data Source")
+        Me.ctlDatabaseName.Text = settingsTyped.GetValueFromConnectionString("Initial Catalog")
     End Sub
 
     Private Sub cmdRulesLink_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles cmdRulesLink.LinkClicked
