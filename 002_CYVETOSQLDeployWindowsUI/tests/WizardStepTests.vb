@@ -168,7 +168,7 @@ Public Class WizardStepTests
     <Test()> _
     Public Sub ReconcileOnANewServerConnectionNeedsTheDatabase()
         File.WriteAllText(Path.Combine(mFolder, "missing.sql"), "CREATE DATABASE NoSuchDatabase" & vbCrLf & "GO" & vbCrLf)
-        Loader.gsqlFiles.Add(New SQLFile(New FileInfo(Path.Combine(mFolder, "missing.sql"))))
+        Loader.gsqlFiles.Add(ScriptFile("missing"))
         Loader.gsettings.Mode = UserModeEnum.ReconcileMode
         Loader.gsettings.IsNewDatabase = True
         Dim step60 As frmStep60ValidateConnection = frmStep60ValidateConnection.FrmLogon

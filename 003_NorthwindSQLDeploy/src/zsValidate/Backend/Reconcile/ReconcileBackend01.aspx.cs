@@ -44,7 +44,8 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Reconcile
 				sqlFileFinder.Fill(settingsInformation);
 				sqlFileFinder.SetEnabledOnAllFiles(true);
 
-				string dbName = sqlFileFinder.EnabledFiles().Count > 0 ? sqlFileFinder.EnabledFiles()[0].GetDatabaseName() : "";
+				SQLFileCollection enabledFiles = sqlFileFinder.EnabledFiles();
+				string dbName = enabledFiles.Count > 0 ? enabledFiles[0].GetDatabaseName() : "";
 				if(dbName == "")
 				{
 					errMsg.Text = "Your first script MUST contain a CREATE DATABASE statement. <br> Please change the SQL files.";
