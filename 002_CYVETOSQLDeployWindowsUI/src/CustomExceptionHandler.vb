@@ -1,7 +1,6 @@
 Option Strict On
 Option Explicit On 
 
-Imports CYVETO.Framework.WindowsUI.ApplicationSettings
 Imports CYVETO.SQLDeploy.Business
 Imports System.IO
 Imports System.Runtime.InteropServices

@@ -1,4 +1,3 @@
-Imports CYVETO.Framework.Configuration
 Imports CYVETO.SQLDeploy.Business
 Imports CYVETO.SQLDeploy.UnitTests
 Imports System.Reflection

@@ -83,7 +83,6 @@ Friend Class frmStep60ValidateConnection
         Dim i As Integer
         For i = 0 To pcboName.Items.Count - 1
             If Convert.ToString(pcboName.Items(i).ToString) = pstrDropDownValue Then
-                'VB6_parenthesizedProperty_Note get is left unchanged.
                 pcboName.SelectedIndex = i
             End If
         Next i
@@ -166,7 +165,6 @@ Friend Class frmStep60ValidateConnection
                     Beep()
                     MessageBox.Show("Please type numerical positive integer number in the text box", "Validation", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     ctlTimeOut.Focus()
-                    'VB6_parenthesizedProperty_Note set is left unchanged.
                     ctlTimeOut.SelectionStart = 0
                     ctlTimeOut.SelectionLength = Len(ctlTimeOut.Text)
                     Exit Try
@@ -174,7 +172,6 @@ Friend Class frmStep60ValidateConnection
                     Beep()
                     MessageBox.Show("Please type numerical positive integer number in the text box", "Validation", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     ctlTimeOut.Focus()
-                    'VB6_parenthesizedProperty_Note set is left unchanged.
                     ctlTimeOut.SelectionStart = 0
                     ctlTimeOut.SelectionLength = Len(ctlTimeOut.Text)
                     Exit Try
@@ -183,7 +180,6 @@ Friend Class frmStep60ValidateConnection
                 Beep()
                 MessageBox.Show("Please numerical positive integer number in the text box", "Validation", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 ctlTimeOut.Focus()
-                'VB6_parenthesizedProperty_Note set is left unchanged.
                 ctlTimeOut.SelectionStart = 0
                 ctlTimeOut.SelectionLength = Len(ctlTimeOut.Text)
                 Exit Try
@@ -269,7 +265,6 @@ Friend Class frmStep60ValidateConnection
                     Beep()
                     MessageBox.Show("Specified SQL Server not found " & Chr(13) & Chr(10) & Chr(13) & Chr(10) & Loader.gsettings.Connection, "Validation", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Me.ctlConnection.Focus()
-                    'VB6_parenthesizedProperty_Note set is left unchanged.
                     Me.ctlConnection.SelectionStart = 0
                     Me.ctlConnection.SelectionLength = Len(Me.ctlConnection.Text)
                 End If
