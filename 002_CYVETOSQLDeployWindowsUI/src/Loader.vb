@@ -123,7 +123,7 @@ Module Loader
             Application.DoEvents()
             ' The form is shown modelessly and only kept alive by the message loop started
             ' below.
-            With frmStep10StartUp.FrmLogon
+            With frmStep10StartUp.Instance
                 .Tag = "SQL Deploy"
                 .Show()
             End With
@@ -371,9 +371,8 @@ Module Loader
     Public Sub KeepWWWTextRight(ByRef frm As System.Windows.Forms.Form)
         Dim attTitle As Reflection.AssemblyTitleAttribute
         Dim strTitle As String
-        Dim sngFactor As Double
-        Dim longScreenWidth As Integer
         Dim longTitleBarWidth As Integer
+        Dim longTitleWidth As Integer
         Dim longwwwWidth As Integer
         Dim longWidthOfSpace As Integer
         Dim longNoOfSpaces As Integer
@@ -390,18 +389,15 @@ Module Loader
                  Reflection.AssemblyTitleAttribute)
             strTitle = attTitle.Title
 
-            longScreenWidth = Screen.PrimaryScreen.Bounds.Width
-            sngFactor = 1028 / longScreenWidth
             longTitleBarWidth = frm.Width
             Dim grfTitle As Graphics = Graphics.FromHwnd(frm.Handle)
             longWidthOfSpace = CInt(grfTitle.MeasureString(Space(1), frm.Font).Width)
-            longwwwWidth = CInt(grfTitle.MeasureString(strTitle & " ", frm.Font).Width)
-            ' longScreenWidth is reused here to hold the pixel width of the site text.
-            longScreenWidth = CInt(grfTitle.MeasureString("www.vendor.example", frm.Font).Width)
+            longTitleWidth = CInt(grfTitle.MeasureString(strTitle & " ", frm.Font).Width)
+            longwwwWidth = CInt(grfTitle.MeasureString("www.vendor.example", frm.Font).Width)
             grfTitle.Dispose()
             ' Example: a form 600 wide, title 200, site text 150 and a 4-pixel space give
             ' (600-200-150)/4 = 62.5, which CInt rounds to 62 spaces.
-            longNoOfSpaces = CInt((longTitleBarWidth - longwwwWidth - longScreenWidth) / longWidthOfSpace)
+            longNoOfSpaces = CInt((longTitleBarWidth - longTitleWidth - longwwwWidth) / longWidthOfSpace)
             ' The margin starts at five space widths; the border style below adds pixels, or
             ' replaces it with a fixed 15.
             longMargin = longWidthOfSpace * 5
@@ -499,7 +495,7 @@ Module Loader
 
 #End Region
 
-#Region "Aboout reference..."
+#Region "About reference..."
     ''' <summary>
     ''' Builds the same registration object as the startup check, with the version number read
     ''' in any culture as written (2.1), only to show its About box.

@@ -65,7 +65,7 @@ Friend Module basSQLServersList
         Dim phenv As Integer
 
         Dim strNewConnStrOut, strServersList As String
-        Dim intOpenBraceCount, intCloseBraceCount As Short
+        Dim intOpenBracePos, intCloseBracePos As Short
         Dim intLen As Short
 
         Dim sResult As Short
@@ -108,16 +108,16 @@ Friend Module basSQLServersList
         If (sResult = SQL_SUCCESS) Or (sResult = SQL_NEED_DATA) Then
 
             'Determine starting point
-            intOpenBraceCount = CShort(InStr(InStr(1, strNewConnStrOut, "server="), strNewConnStrOut, "{"))
+            intOpenBracePos = CShort(InStr(InStr(1, strNewConnStrOut, "server="), strNewConnStrOut, "{"))
 
             'Get the set of servers within the braces
-            strServersList = Mid(strNewConnStrOut, (intOpenBraceCount + 1))
+            strServersList = Mid(strNewConnStrOut, (intOpenBracePos + 1))
 
             'Determine end of set of servers
-            intCloseBraceCount = CShort(InStr(1, strServersList, "}"))
+            intCloseBracePos = CShort(InStr(1, strServersList, "}"))
 
             'Get set of servers
-            strServersList = Left(strServersList, (intCloseBraceCount - 1)) + ";"
+            strServersList = Left(strServersList, (intCloseBracePos - 1)) + ";"
 
         End If
 

@@ -50,9 +50,9 @@ Partial Class frmBase
     Friend WithEvents mnuSampleWinform As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem4 As System.Windows.Forms.MenuItem
     Friend WithEvents mnuResetSamples As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem5 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuRunUnitTests As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem6 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem7 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuUserGuide As System.Windows.Forms.MenuItem
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.btnFinish = New System.Windows.Forms.Button()
         Me.btnBack = New System.Windows.Forms.Button()
@@ -70,7 +70,7 @@ Partial Class frmBase
         Me.MenuItem2 = New System.Windows.Forms.MenuItem()
         Me.mnuOptions = New System.Windows.Forms.MenuItem()
         Me.mnuHelp = New System.Windows.Forms.MenuItem()
-        Me.MenuItem7 = New System.Windows.Forms.MenuItem()
+        Me.mnuUserGuide = New System.Windows.Forms.MenuItem()
         Me.MenuItem3 = New System.Windows.Forms.MenuItem()
         Me.mnuSampleAccess = New System.Windows.Forms.MenuItem()
         Me.mnuSampleASPX = New System.Windows.Forms.MenuItem()
@@ -79,7 +79,7 @@ Partial Class frmBase
         Me.mnuResetSamples = New System.Windows.Forms.MenuItem()
         Me.mnuKB = New System.Windows.Forms.MenuItem()
         Me.MenuItem6 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem5 = New System.Windows.Forms.MenuItem()
+        Me.mnuRunUnitTests = New System.Windows.Forms.MenuItem()
         Me.MenuItem1 = New System.Windows.Forms.MenuItem()
         Me.mnuAbout = New System.Windows.Forms.MenuItem()
         Me.Panel1 = New System.Windows.Forms.Panel()
@@ -209,13 +209,13 @@ Partial Class frmBase
         'mnuHelp
         '
         Me.mnuHelp.Index = 2
-        Me.mnuHelp.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuItem7, Me.MenuItem3, Me.mnuKB, Me.MenuItem6, Me.MenuItem5, Me.MenuItem1, Me.mnuAbout})
+        Me.mnuHelp.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuUserGuide, Me.MenuItem3, Me.mnuKB, Me.MenuItem6, Me.mnuRunUnitTests, Me.MenuItem1, Me.mnuAbout})
         Me.mnuHelp.Text = "&Help"
         '
-        'MenuItem7
+        'mnuUserGuide
         '
-        Me.MenuItem7.Index = 0
-        Me.MenuItem7.Text = "User Guide..."
+        Me.mnuUserGuide.Index = 0
+        Me.mnuUserGuide.Text = "User Guide..."
         '
         'MenuItem3
         '
@@ -260,10 +260,10 @@ Partial Class frmBase
         Me.MenuItem6.Index = 3
         Me.MenuItem6.Text = "-"
         '
-        'MenuItem5
+        'mnuRunUnitTests
         '
-        Me.MenuItem5.Index = 4
-        Me.MenuItem5.Text = "Run Unit Tests..."
+        Me.mnuRunUnitTests.Index = 4
+        Me.mnuRunUnitTests.Text = "Run Unit Tests..."
         '
         'MenuItem1
         '

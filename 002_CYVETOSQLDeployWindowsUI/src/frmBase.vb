@@ -120,7 +120,6 @@ Public Class frmBase
     End Sub
 
     ' Sets the whole locations and sizes of the children forms
-    'Checks those forms variable memberNotShowThis = False before modifying
     Protected Sub SetFormLocationSize(ByVal pfrmCurrent As Form)
         ' Called by Next, Back and closing, so this form's geometry is stored through Loader
         ' before the form disappears.
@@ -251,15 +250,15 @@ Public Class frmBase
     ''' Starts the NUnit GUI from NUnit\bin under the application folder and passes it the unit test
     ''' assembly.
     ''' </summary>
-    Private Sub MenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem5.Click
-        Dim VModellerPath, pathArgs As String
-        VModellerPath = System.AppDomain.CurrentDomain.BaseDirectory
+    Private Sub mnuRunUnitTests_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuRunUnitTests.Click
+        Dim strBaseDirectory, pathArgs As String
+        strBaseDirectory = System.AppDomain.CurrentDomain.BaseDirectory
         ' The assembly path is wrapped in quotes so that a folder with spaces stays one argument.
         ' For example, a base directory of C:\My App\ gives "C:\My
         ' App\CYVETO.SQLDeploy.UnitTests.dll".
-        pathArgs = """" & VModellerPath & "CYVETO.SQLDeploy.UnitTests.dll" & """"
+        pathArgs = """" & strBaseDirectory & "CYVETO.SQLDeploy.UnitTests.dll" & """"
         Try
-            Process.Start(VModellerPath & "NUnit\bin\nunit-gui.exe", pathArgs)
+            Process.Start(strBaseDirectory & "NUnit\bin\nunit-gui.exe", pathArgs)
         Catch ex As Exception
             ' Shows the full exception and the command line that was tried, so the user can run it
             ' by hand.
@@ -267,7 +266,7 @@ Public Class frmBase
         End Try
     End Sub
 
-    Private Sub MenuItem7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem7.Click
+    Private Sub mnuUserGuide_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuUserGuide.Click
         ' The user guide opens in the default browser, like the knowledge base item.
         System.Diagnostics.Process.Start("xdg-open", "http://www.vendor.example/SQLDeploy/UserGuide.aspx")
     End Sub

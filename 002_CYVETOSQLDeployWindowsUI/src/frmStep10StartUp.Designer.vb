@@ -15,7 +15,7 @@ Partial Class frmStep10StartUp
     Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
     Public WithEvents lblWizardName As System.Windows.Forms.Label
     Friend WithEvents cmdCheckUpdate As System.Windows.Forms.LinkLabel
-    Friend WithEvents LinkLabel2 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnkIntroduction As System.Windows.Forms.LinkLabel
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.Container
@@ -29,7 +29,7 @@ Partial Class frmStep10StartUp
         Me.lblVersion = New System.Windows.Forms.Label
         Me.PictureBox2 = New System.Windows.Forms.PictureBox
         Me.cmdCheckUpdate = New System.Windows.Forms.LinkLabel
-        Me.LinkLabel2 = New System.Windows.Forms.LinkLabel
+        Me.lnkIntroduction = New System.Windows.Forms.LinkLabel
         Me.SuspendLayout()
         '
         'btnCancel
@@ -84,16 +84,16 @@ Partial Class frmStep10StartUp
         Me.cmdCheckUpdate.TabStop = True
         Me.cmdCheckUpdate.Text = "Check for Update"
         '
-        'LinkLabel2
+        'lnkIntroduction
         '
-        Me.LinkLabel2.BackColor = System.Drawing.Color.White
-        Me.LinkLabel2.LinkArea = New System.Windows.Forms.LinkArea(498, 7)
-        Me.LinkLabel2.Location = New System.Drawing.Point(168, 96)
-        Me.LinkLabel2.Name = "LinkLabel2"
-        Me.LinkLabel2.Size = New System.Drawing.Size(352, 176)
-        Me.LinkLabel2.TabIndex = 31
-        Me.LinkLabel2.TabStop = True
-        Me.LinkLabel2.Text = "How many times have you deployed an initial version of your SQL Server or MSDE Da" & _
+        Me.lnkIntroduction.BackColor = System.Drawing.Color.White
+        Me.lnkIntroduction.LinkArea = New System.Windows.Forms.LinkArea(498, 7)
+        Me.lnkIntroduction.Location = New System.Drawing.Point(168, 96)
+        Me.lnkIntroduction.Name = "lnkIntroduction"
+        Me.lnkIntroduction.Size = New System.Drawing.Size(352, 176)
+        Me.lnkIntroduction.TabIndex = 31
+        Me.lnkIntroduction.TabStop = True
+        Me.lnkIntroduction.Text = "How many times have you deployed an initial version of your SQL Server or MSDE Da" & _
             "tabase application to your clients or departments, then wondered how you are goi" & _
             "ng to make updates to the Database schema in the future without hassle?" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "SQL Deploy solv" & _
             "es this problem by automatically performing Database updates as a part of your a" & _
@@ -106,7 +106,7 @@ Partial Class frmStep10StartUp
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(544, 470)
         Me.Controls.Add(Me.cmdCheckUpdate)
-        Me.Controls.Add(Me.LinkLabel2)
+        Me.Controls.Add(Me.lnkIntroduction)
         Me.Controls.Add(Me.lblWizardName)
         Me.Controls.Add(Me.lblVersion)
         Me.Controls.Add(Me.PictureBox2)
@@ -115,7 +115,7 @@ Partial Class frmStep10StartUp
         Me.Controls.SetChildIndex(Me.PictureBox2, 0)
         Me.Controls.SetChildIndex(Me.lblVersion, 0)
         Me.Controls.SetChildIndex(Me.lblWizardName, 0)
-        Me.Controls.SetChildIndex(Me.LinkLabel2, 0)
+        Me.Controls.SetChildIndex(Me.lnkIntroduction, 0)
         Me.Controls.SetChildIndex(Me.cmdCheckUpdate, 0)
         Me.ResumeLayout(False)
 

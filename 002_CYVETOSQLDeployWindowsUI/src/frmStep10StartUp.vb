@@ -13,21 +13,21 @@ Public Class frmStep10StartUp
 
 #Region " Code I added "
     ''' <summary>
-    ''' Shared cached welcome form that FrmLogon returns. OnLoad also stores the first loaded
+    ''' Shared cached welcome form that Instance returns. OnLoad also stores the first loaded
     ''' instance here, so later lookups reuse the form already shown instead of building a second
     ''' one.
     ''' </summary>
     Private Shared frmThis As frmStep10StartUp
     ''' <summary>
     ''' Creates the welcome form on first access and returns the same instance after that. The step
-    ''' forms that OnNext moves to are reached through their own FrmLogon in the same way.
+    ''' forms that OnNext moves to are reached through their own Instance in the same way.
     ''' </summary>
-    Public Shared ReadOnly Property FrmLogon() As frmStep10StartUp
+    Public Shared ReadOnly Property Instance() As frmStep10StartUp
         Get
             If frmThis Is Nothing Then
                 frmThis = New frmStep10StartUp
             End If
-            FrmLogon = frmThis
+            Instance = frmThis
         End Get
     End Property
 
@@ -42,9 +42,9 @@ Public Class frmStep10StartUp
         ' gbolFreeMode picks the next step: when it is false the wizard goes to the XML file step,
         ' otherwise it goes straight to the run mode step.
         If Not gbolFreeMode Then
-            OnNext(frmStep20XMLFile.FrmLogon)
+            OnNext(frmStep20XMLFile.Instance)
         Else
-            OnNext(frmStep30RunMode.FrmLogon)
+            OnNext(frmStep30RunMode.Instance)
         End If
     End Sub
 
@@ -80,8 +80,8 @@ Public Class frmStep10StartUp
     End Sub
 
     Public Sub FillProdVersion()
-        Dim SQLDeployVersion As New DatabaseUpgrader
-        lblVersion.Text = "Version " & SQLDeployVersion.BusinessVersion.Major.ToString & "." & SQLDeployVersion.BusinessVersion.Minor.ToString
+        Dim objUpgrader As New DatabaseUpgrader
+        lblVersion.Text = "Version " & objUpgrader.BusinessVersion.Major.ToString & "." & objUpgrader.BusinessVersion.Minor.ToString
     End Sub
 
 
@@ -145,7 +145,7 @@ Public Class frmStep10StartUp
         Return (returnVersion)
     End Function
 
-    Private Sub LinkLabel2_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel2.LinkClicked
+    Private Sub lnkIntroduction_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkIntroduction.LinkClicked
         System.Diagnostics.Process.Start("xdg-open", "http://www.deploytools.example/sqldeploy/")
     End Sub
 

@@ -19,18 +19,18 @@ Partial Public Class frmStep20XMLFile
 
 #Region "Global Declarations"
     ''' <summary>
-    ''' One shared instance backs every access through FrmLogon, so text typed here survives moving
+    ''' One shared instance backs every access through Instance, so text typed here survives moving
     ''' back and forward between wizard steps.
     ''' </summary>
     Shared frmThis As frmStep20XMLFile
-    Public Shared ReadOnly Property FrmLogon() As frmStep20XMLFile
+    Public Shared ReadOnly Property Instance() As frmStep20XMLFile
         Get
             ' Created lazily on first access; later calls return the same form rather than a new
             ' one.
             If frmThis Is Nothing Then
                 frmThis = New frmStep20XMLFile
             End If
-            Return CType(frmThis, frmStep20XMLFile)
+            Return frmThis
         End Get
     End Property
 
@@ -71,8 +71,8 @@ Partial Public Class frmStep20XMLFile
 			ctlIniFileNew.Text = Application.StartupPath & "\Settings.sdproj"
 			' FullName turns the joined text into an absolute, normalised path, e.g. a startup
 			' path of C:\App gives C:\App\Settings.sdproj.
-			Dim strFI As New System.IO.FileInfo(ctlIniFileNew.Text)
-			ctlIniFileNew.Text = strFI.FullName
+			Dim fiNewFile As New System.IO.FileInfo(ctlIniFileNew.Text)
+			ctlIniFileNew.Text = fiNewFile.FullName
         End If
 
     End Sub 'OnLoad
@@ -87,12 +87,12 @@ Partial Public Class frmStep20XMLFile
     Protected Overloads Overrides Sub OnBack()
         ' Restores step 10's title, description and version text before the base navigation shows
         ' that form again.
-        With frmStep10StartUp.FrmLogon
-            Loader.GetFormLocationSizeAll(frmStep10StartUp.FrmLogon)
+        With frmStep10StartUp.Instance
+            Loader.GetFormLocationSizeAll(frmStep10StartUp.Instance)
             .lblTitle.Text = "Welcome to CYVETO SQL Deploy Wizard"
             .lblDescription.Text = "Automatically Update SQL Server or MSDE Applications with CYVETO SQL Deploy "
             .FillProdVersion()
-            MyBase.OnBack(frmStep10StartUp.FrmLogon)
+            MyBase.OnBack(frmStep10StartUp.Instance)
         End With
 
     End Sub
@@ -213,7 +213,7 @@ Partial Public Class frmStep20XMLFile
         Try
             ' Reached only when loading succeeded; moves on to the run mode step, and a failure
             ' there is shown using the Err object's number and description.
-            OnNext(frmStep30RunMode.FrmLogon)
+            OnNext(frmStep30RunMode.Instance)
         Catch ex As Exception
             Beep()
             MessageBox.Show("Error: " & Err.Number & " " & Err.Description, "btnNext_Click", _
@@ -283,8 +283,8 @@ Partial Public Class frmStep20XMLFile
             Dim strFolderForNewFile As String
             strFolderForNewFile = dlgFolderBrowse.SelectedPath
             Me.ctlIniFileNew.Text = strFolderForNewFile & "\Settings.sdproj"
-            Dim strFI As New System.IO.FileInfo(ctlIniFileNew.Text)
-            Me.ctlIniFileNew.Text = strFI.FullName
+            Dim fiNewFile As New System.IO.FileInfo(ctlIniFileNew.Text)
+            Me.ctlIniFileNew.Text = fiNewFile.FullName
         End If
 
 

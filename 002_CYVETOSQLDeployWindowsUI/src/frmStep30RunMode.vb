@@ -1,8 +1,8 @@
 Imports CYVETO.SQLDeploy.Business
 ''' <summary>
 ''' Lets the user pick how scripts are applied, stores the choice in gsettings.Mode and moves to the
-''' matching next wizard step. One shared instance is reached through FrmLogon, so its radio buttons
-''' and intLastOpend keep their state across back and forward moves. OnLoad copies the saved mode
+''' matching next wizard step. One shared instance is reached through Instance, so its radio buttons
+''' and intLastOpened keep their state across back and forward moves. OnLoad copies the saved mode
 ''' onto the radio buttons. OnNext writes the selection back and reloads the next form only when the
 ''' mode differs from the one it was last loaded for.
 ''' </summary>
@@ -21,14 +21,14 @@ Public Class frmStep30RunMode
     ''' Type code (1 directory, 2 reconcile, 3 single file) last passed to a next form's LoadForm; 0
     ''' means none yet, so the first Next always loads.
     ''' </summary>
-    Private intLastOpend As Integer = 0
+    Private intLastOpened As Integer = 0
 
     Private Shared frmThis As frmStep30RunMode
 
     ''' <summary>
     ''' Creates the single instance on first access; every later call returns that same form.
     ''' </summary>
-    Public Shared ReadOnly Property FrmLogon() As frmStep30RunMode
+    Public Shared ReadOnly Property Instance() As frmStep30RunMode
         Get
             If frmThis Is Nothing Then
                 frmThis = New frmStep30RunMode()
@@ -61,12 +61,12 @@ Public Class frmStep30RunMode
 
     Protected Overrides Sub OnBack()
         If Not gbolFreeMode Then
-            Dim formPrevious As frmStep20XMLFile = frmStep20XMLFile.FrmLogon()
+            Dim formPrevious As frmStep20XMLFile = frmStep20XMLFile.Instance()
             ' Prefill the previous step with the XML file held in settings.
             formPrevious.ctlIniFile.Text = gsettings.XMLFileInfo.FullName
             OnBack(formPrevious)
         Else
-            Dim formPrevious As frmStep10StartUp = frmStep10StartUp.FrmLogon()
+            Dim formPrevious As frmStep10StartUp = frmStep10StartUp.Instance()
             GetFormLocationSizeAll(formPrevious)
             formPrevious.lblTitle.Text = "Welcome to CYVETO SQL Deploy Wizard"
             formPrevious.lblDescription.Text = "Automatically Update SQL Server or MSDE Applications with CYVETO SQL Deploy "
@@ -86,7 +86,7 @@ Public Class frmStep30RunMode
             gsettings.Mode = UserModeEnum.ReconcileMode
             intType = 2
         ElseIf rdoServer2Server.Checked Then
-            Dim formNext As frmStep35PickServers = frmStep35PickServers.FrmLogon()
+            Dim formNext As frmStep35PickServers = frmStep35PickServers.Instance()
             MyBase.OnNext(formNext)
             Exit Sub
         Else
@@ -95,19 +95,19 @@ Public Class frmStep30RunMode
         End If
 
         If gsettings.Mode = UserModeEnum.AutomaticMode Or gsettings.Mode = UserModeEnum.ReconcileMode Then
-            Dim formNext As frmStep40SelectSQLFiles = frmStep40SelectSQLFiles.FrmLogon()
+            Dim formNext As frmStep40SelectSQLFiles = frmStep40SelectSQLFiles.Instance()
             ' Picking directory upgrade (1) and later reconcile (2) reloads the form, since 2 <>
             ' 1, while picking 1 again keeps its earlier state.
-            If intType <> intLastOpend Then
+            If intType <> intLastOpened Then
                 formNext.LoadForm()
-                intLastOpend = intType
+                intLastOpened = intType
             End If
             MyBase.OnNext(formNext)
         ElseIf gsettings.Mode = UserModeEnum.SingleFileMode Then
-            Dim formNext As frmStep40SelectOneFile = frmStep40SelectOneFile.FrmLogon()
-            If intType <> intLastOpend Then
+            Dim formNext As frmStep40SelectOneFile = frmStep40SelectOneFile.Instance()
+            If intType <> intLastOpened Then
                 formNext.LoadForm()
-                intLastOpend = intType
+                intLastOpened = intType
             End If
             formNext.btnNext.Focus()
             MyBase.OnNext(formNext)
@@ -124,7 +124,7 @@ Public Class frmStep30RunMode
     ''' <summary>
     ''' Opens the user guide page through the system's default handler.
     ''' </summary>
-    Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llbzsDataVersionLink.LinkClicked
+    Private Sub llbzsDataVersionLink_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llbzsDataVersionLink.LinkClicked
         System.Diagnostics.Process.Start("xdg-open", "http://www.vendor.example/sqldeploy/UserGuide.aspx#SavingXmlAndSqlFiles")
     End Sub
 End Class

@@ -9,12 +9,12 @@ Imports CYVETO.SQLDeploy.Business
 ''' check the path before showing the script in the report form. On Next, the existing file goes
 ''' into the shared settings and into gsqlFiles, and control passes to the script-type step's cached
 ''' instance. The form is reached through either of two separate shared instances, DefInstance or
-''' FrmLogon.
+''' Instance.
 ''' </summary>
 Friend Class frmStep40SelectOneFile
     Inherits frmBase
 
-#Region "Defaul Instance"
+#Region "Default Instance"
     ''' <summary>
     ''' Backing field for DefInstance; the getter replaces it with a new form when it is Nothing or
     ''' already disposed.
@@ -62,16 +62,16 @@ Friend Class frmStep40SelectOneFile
     End Sub
 
     ''' <summary>
-    ''' Cached instance behind FrmLogon, kept apart from the DefInstance field, so the two
+    ''' Cached instance behind Instance, kept apart from the DefInstance field, so the two
     ''' properties can return different forms.
     ''' </summary>
     Private Shared frmThis As frmStep40SelectOneFile
-    Public Shared ReadOnly Property FrmLogon() As frmStep40SelectOneFile
+    Public Shared ReadOnly Property Instance() As frmStep40SelectOneFile
         Get
             If frmThis Is Nothing Then
                 frmThis = New frmStep40SelectOneFile
             End If
-            FrmLogon = frmThis
+            Instance = frmThis
         End Get
     End Property
 
@@ -163,7 +163,7 @@ Friend Class frmStep40SelectOneFile
             Me.Hide()
 
             Dim step5 As frmStep50ScriptType
-            step5 = frmStep50ScriptType.FrmLogon
+            step5 = frmStep50ScriptType.Instance
             step5.LoadForm()
             OnNext(CType(step5, Form))
             Me.Cursor = Cursors.Default
@@ -180,8 +180,8 @@ Friend Class frmStep40SelectOneFile
     End Sub
 
     Protected Overrides Sub OnBack()
-        ' Back returns to the run-mode step's cached FrmLogon instance.
-        MyBase.OnBack(frmStep30RunMode.FrmLogon)
+        ' Back returns to the run-mode step's cached Instance.
+        MyBase.OnBack(frmStep30RunMode.Instance)
     End Sub
 
     Protected Overrides Sub FillTitleDescription()

@@ -8,11 +8,11 @@ Public Class frmStep40SelectSQLFiles
 #Region " Windows Form Designer generated code "
 
     ''' <summary>
-    ''' Every call to FrmLogon returns this one shared instance, so going back and then forward
+    ''' Every call to Instance returns this one shared instance, so going back and then forward
     ''' in the wizard shows the same form with its folder, grid and check states unchanged.
     ''' </summary>
     Private Shared frmThis As frmStep40SelectSQLFiles 'Only want a single instance of the form
-    Public Shared ReadOnly Property FrmLogon() As frmStep40SelectSQLFiles
+    Public Shared ReadOnly Property Instance() As frmStep40SelectSQLFiles
         Get
             ' The instance is created on first access, which runs InitializeComponent then; it
             ' is never reset here.
@@ -71,7 +71,7 @@ Public Class frmStep40SelectSQLFiles
             gsettings.IsNewDatabase = False
         End If
 
-        frm = frmStep50ScriptType.FrmLogon
+        frm = frmStep50ScriptType.Instance
         ' LoadForm is called on the shared next-step form before it is shown, so that step
         ' builds its view from the settings stored above.
         frm.LoadForm()
@@ -117,7 +117,7 @@ Public Class frmStep40SelectSQLFiles
 
     Protected Overrides Sub OnBack()
         Dim frm As frmStep30RunMode
-        frm = frmStep30RunMode.FrmLogon
+        frm = frmStep30RunMode.Instance
         MyBase.OnBack(CType(frm, Form))
     End Sub
 
@@ -274,13 +274,13 @@ Public Class frmStep40SelectSQLFiles
 
     Private Sub dgSQLScriptFiles_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles dgSQLScriptFiles.MouseUp
         ' Index of the Enabled check-box column in the grid's table style.
-        Dim intReadFileFromDropDown As Integer = 0
+        Dim intEnabledColumn As Integer = 0
 
         Dim myHitTestInfo As DataGrid.HitTestInfo = dgSQLScriptFiles.HitTest(e.X, e.Y)
         Dim objFileFound As SQLFileFound
         Try
             If myHitTestInfo.Type = DataGrid.HitTestType.Cell Then
-                If myHitTestInfo.Column = intReadFileFromDropDown Then
+                If myHitTestInfo.Column = intEnabledColumn Then
                     ' A single mouse-up on an Enabled cell flips the check box in one click.
                     ' The write goes to the bound dataset row, which also raises
                     ' ColumnChanged.

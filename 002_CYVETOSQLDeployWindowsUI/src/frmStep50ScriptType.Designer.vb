@@ -23,7 +23,7 @@ Partial Class frmStep50ScriptType
     Friend WithEvents ctlOptionExisting As System.Windows.Forms.RadioButton
     Friend WithEvents ctlOptionNew As System.Windows.Forms.RadioButton
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents lblCreateFounInSQLFile As System.Windows.Forms.Label
+    Friend WithEvents lblCreateFoundInSQLFile As System.Windows.Forms.Label
     Friend WithEvents lblNewDatabaseName As System.Windows.Forms.Label
     Friend WithEvents gpbNewDatabase As System.Windows.Forms.GroupBox
     Friend WithEvents pnlExistingDatabase As System.Windows.Forms.Panel
@@ -43,7 +43,7 @@ Partial Class frmStep50ScriptType
         Me.ctlOptionNew = New System.Windows.Forms.RadioButton
         Me.ctlOptionExisting = New System.Windows.Forms.RadioButton
         Me.lblInfo = New System.Windows.Forms.Label
-        Me.lblCreateFounInSQLFile = New System.Windows.Forms.Label
+        Me.lblCreateFoundInSQLFile = New System.Windows.Forms.Label
         Me.Label2 = New System.Windows.Forms.Label
         Me.gpbNewDatabase = New System.Windows.Forms.GroupBox
         Me.picExistingDatabase = New System.Windows.Forms.PictureBox
@@ -119,13 +119,13 @@ Partial Class frmStep50ScriptType
         Me.lblInfo.Text = "You can create a new SQL Server database or use a existing database. Which do you" & _
             " want to do?"
         '
-        'lblCreateFounInSQLFile
+        'lblCreateFoundInSQLFile
         '
-        Me.lblCreateFounInSQLFile.Location = New System.Drawing.Point(16, 32)
-        Me.lblCreateFounInSQLFile.Name = "lblCreateFounInSQLFile"
-        Me.lblCreateFounInSQLFile.Size = New System.Drawing.Size(456, 32)
-        Me.lblCreateFounInSQLFile.TabIndex = 14
-        Me.lblCreateFounInSQLFile.Text = "SQL File [xxyyy.sql]   (Create Database statement found)"
+        Me.lblCreateFoundInSQLFile.Location = New System.Drawing.Point(16, 32)
+        Me.lblCreateFoundInSQLFile.Name = "lblCreateFoundInSQLFile"
+        Me.lblCreateFoundInSQLFile.Size = New System.Drawing.Size(456, 32)
+        Me.lblCreateFoundInSQLFile.TabIndex = 14
+        Me.lblCreateFoundInSQLFile.Text = "SQL File [xxyyy.sql]   (Create Database statement found)"
         '
         'Label2
         '
@@ -142,7 +142,7 @@ Partial Class frmStep50ScriptType
         Me.gpbNewDatabase.Controls.Add(Me.lblExistingDatabaseName)
         Me.gpbNewDatabase.Controls.Add(Me.lblNewDatabaseName)
         Me.gpbNewDatabase.Controls.Add(Me.Label2)
-        Me.gpbNewDatabase.Controls.Add(Me.lblCreateFounInSQLFile)
+        Me.gpbNewDatabase.Controls.Add(Me.lblCreateFoundInSQLFile)
         Me.gpbNewDatabase.Controls.Add(Me.lblExistingDatabase)
         Me.gpbNewDatabase.Controls.Add(Me.PictureBox1)
         Me.gpbNewDatabase.FlatStyle = System.Windows.Forms.FlatStyle.System

@@ -11,11 +11,11 @@ Friend Class frmStep50ScriptType
 	Inherits frmBase
 #Region "Default Code"
    ''' <summary>
-   ''' One shared instance, created on first access by FrmLogon, so the page keeps its radio-button
+   ''' One shared instance, created on first access by Instance, so the page keeps its radio-button
    ''' state when the user moves back and forth.
    ''' </summary>
    Private Shared frmThis As frmStep50ScriptType
-   Public Shared ReadOnly Property FrmLogon() As frmStep50ScriptType
+   Public Shared ReadOnly Property Instance() As frmStep50ScriptType
        Get
            If frmThis Is Nothing Then
                frmThis = New frmStep50ScriptType
@@ -30,7 +30,7 @@ Friend Class frmStep50ScriptType
        Try
            Me.Cursor = Cursors.WaitCursor
 
-           Dim frm As frmStep60ValidateConnection = frmStep60ValidateConnection.FrmLogon
+           Dim frm As frmStep60ValidateConnection = frmStep60ValidateConnection.Instance
 
            ' Each radio button is tested explicitly. If neither or both are checked, the last
            ' branch only beeps and shows a message, and the code then carries on to the next
@@ -41,10 +41,10 @@ Friend Class frmStep50ScriptType
                frm.lblOptionDatabase.Text = "Using Existing Database"
            ElseIf ctlOptionNew.Checked And ctlOptionExisting.Checked = False Then
                'we use a new database based on the create database found in the first file
-               Dim objPerson As SQLFile = CType(gsqlFiles.Item(0), SQLFile)
+               Dim objSQLFile As SQLFile = gsqlFiles.Item(0)
                ' Only the first selected file is checked, and an empty name means no CREATE
                ' DATABASE statement was found.
-               Dim strDatabaseFromSql As String = objPerson.GetDatabaseName()
+               Dim strDatabaseFromSql As String = objSQLFile.GetDatabaseName()
                If strDatabaseFromSql.Length > 0 Then
 
                    gsettings.IsNewDatabase = True
@@ -92,16 +92,16 @@ Friend Class frmStep50ScriptType
    End Sub
 
    Protected Overrides Sub OnBack()
-       Dim _Form As Form
+       Dim frmPrevious As Form
        ' New and compare modes pick several files, so going back refreshes and returns to the
        ' multi-file page. Other modes return to the single-file page.
        If gsettings.Mode = UserModeEnum.AutomaticMode Or gsettings.Mode = UserModeEnum.ReconcileMode Then
-           frmStep40SelectSQLFiles.FrmLogon.RefreshExistingList()
-           _Form = frmStep40SelectSQLFiles.FrmLogon
+           frmStep40SelectSQLFiles.Instance.RefreshExistingList()
+           frmPrevious = frmStep40SelectSQLFiles.Instance
        Else
-           _Form = frmStep40SelectOneFile.FrmLogon
+           frmPrevious = frmStep40SelectOneFile.Instance
        End If
-       MyBase.OnBack(_Form)
+       MyBase.OnBack(frmPrevious)
    End Sub
 
    Protected Overrides Sub FillTitleDescription()
@@ -122,8 +122,8 @@ Friend Class frmStep50ScriptType
    Public Sub LoadForm()
 
        'we use a new database based on the create database found in the first file
-       Dim objPerson As SQLFile = CType(gsqlFiles.Item(0), SQLFile)
-       Dim strDatabaseFromSql As String = objPerson.GetDatabaseName()
+       Dim objSQLFile As SQLFile = gsqlFiles.Item(0)
+       Dim strDatabaseFromSql As String = objSQLFile.GetDatabaseName()
 
        If strDatabaseFromSql.Length > 0 Then
 
@@ -161,7 +161,7 @@ Friend Class frmStep50ScriptType
 
            End If
 
-           lblCreateFounInSQLFile.Text = "The SQL File [" & gsqlFiles.Item(0).SQLFileInfo.Name & "] contains a Create Database statement"
+           lblCreateFoundInSQLFile.Text = "The SQL File [" & gsqlFiles.Item(0).SQLFileInfo.Name & "] contains a Create Database statement"
            lblNewDatabaseName.Text = strDatabaseFromSql & strTEMP
            ctlOptionExisting.Checked = False
            ' Setting Checked here also fires the CheckedChanged handlers below, which set

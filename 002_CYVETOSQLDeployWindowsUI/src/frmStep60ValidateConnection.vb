@@ -5,7 +5,7 @@
 ''' panel. OnNext checks the inputs in a fixed order, writes the connection string, timeout and
 ''' flags back to gsettings, and tests the connection; only a passing test loads and shows the next
 ''' page. Loader.gsettings is the state shared between pages, so what this page stores is what later
-''' steps read. Navigation between pages uses the cached FrmLogon instance, which is a separate
+''' steps read. Navigation between pages uses the cached Instance, which is a separate
 ''' object from DefInstance.
 ''' </summary>
 Friend Class frmStep60ValidateConnection
@@ -67,7 +67,7 @@ Friend Class frmStep60ValidateConnection
     ''' DefInstance, it does not replace a form that has been disposed. A form built here becomes
     ''' DefInstance only when this is the entry form.
     ''' </summary>
-    Public Shared ReadOnly Property FrmLogon() As frmStep60ValidateConnection
+    Public Shared ReadOnly Property Instance() As frmStep60ValidateConnection
         Get
             If frmThis Is Nothing Then frmThis = New frmStep60ValidateConnection
             Return frmThis
@@ -82,7 +82,7 @@ Friend Class frmStep60ValidateConnection
         ByVal pcboName As System.Windows.Forms.ComboBox, ByVal pstrDropDownValue As String)
         Dim i As Integer
         For i = 0 To pcboName.Items.Count - 1
-            If Convert.ToString(pcboName.Items(i).ToString) = pstrDropDownValue Then
+            If pcboName.Items(i).ToString = pstrDropDownValue Then
                 pcboName.SelectedIndex = i
             End If
         Next i
@@ -132,14 +132,14 @@ Friend Class frmStep60ValidateConnection
     Private Function FillInComboBox(ByRef strValue As String, ByRef ctlCombo As System.Windows.Forms.ComboBox)
         Try
             Dim nCount As Integer
-            Dim ctlComboText As String
+            Dim strChar As String
             Dim strText As String
 
             strText = ""
             For nCount = 1 To Len(strValue)
                 If Mid(strValue, nCount, 1) <> ";" Then
-                    ctlComboText = Mid(strValue, nCount, 1)
-                    strText = strText & ctlComboText
+                    strChar = Mid(strValue, nCount, 1)
+                    strText = strText & strChar
                 ElseIf Mid(strValue, nCount, 1) = ";" Then
                     ctlCombo.Items.Add(strText)
                     strText = ""
@@ -250,7 +250,7 @@ Friend Class frmStep60ValidateConnection
             Loader.gsettings.CanTurnOnMSDE = Me.ctlMSDE.CheckState
             ' CShort rounds, so "7.6" becomes 8. Text above 32767 makes CShort throw; the outer
             ' Catch then resets the cursor and shows the error, and the page stays.
-            Loader.gsettings.TimeOut = CShort(System.Math.Abs(CShort(Me.ctlTimeOut.Text)))
+            Loader.gsettings.TimeOut = System.Math.Abs(CShort(Me.ctlTimeOut.Text))
 
             Try
                 ' Failure is detected only through an exception here, and the Boolean result is
@@ -283,7 +283,7 @@ Friend Class frmStep60ValidateConnection
             End With
             ' The next page is refreshed through LoadForm from the settings just saved, and only
             ' then shown.
-            Dim frmFinished As frmStep70Finished = frmStep70Finished.FrmLogon
+            Dim frmFinished As frmStep70Finished = frmStep70Finished.Instance
             frmFinished.LoadForm()
             MyBase.OnNext(CType(frmFinished, System.Windows.Forms.Form))
 
@@ -298,7 +298,7 @@ Friend Class frmStep60ValidateConnection
     Protected Overrides Sub OnBack()
         Try
             ' Goes back to the shared script-type page instance.
-            MyBase.OnBack(CType(frmStep50ScriptType.FrmLogon, System.Windows.Forms.Form))
+            MyBase.OnBack(CType(frmStep50ScriptType.Instance, System.Windows.Forms.Form))
         Catch eX As Exception
             Beep()
             MsgBox("Error: " & Err.Number & " " & Err.Description)

@@ -56,7 +56,7 @@ Friend Class frmStep70Finished
     ''' This lazy instance is separate from DefInstance and is created once, with no check for
     ''' disposal. Other steps navigate to it.
     ''' </summary>
-    Public Shared ReadOnly Property FrmLogon() As frmStep70Finished
+    Public Shared ReadOnly Property Instance() As frmStep70Finished
         Get
             If frmThis Is Nothing Then
                 frmThis = New frmStep70Finished
@@ -103,8 +103,8 @@ Friend Class frmStep70Finished
 
     Protected Overrides Sub OnBack()
         Try
-            ' Navigates back to step 60's shared FrmLogon instance.
-            MyBase.OnBack(frmStep60ValidateConnection.FrmLogon)
+            ' Navigates back to step 60's shared Instance.
+            MyBase.OnBack(frmStep60ValidateConnection.Instance)
         Catch ex As Exception
             Beep()
             MessageBox.Show("Error: " & Err.Number & " " & Err.Description, "btnBack_Click", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -223,10 +223,9 @@ Friend Class frmStep70Finished
             Beep()
             result = MessageBox.Show("Do you want to open up the file ‘" & e.ErrorStructure.File.SQLFileInfo.Name & "’ and make changes?", "Modify File", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
             If result = DialogResult.Yes Then
-                Dim notePadProcess As New Process
                 ' Process.Start can return Nothing when no new process is started. The empty Catch
                 ' absorbs the resulting error, and the code moves on to the retry prompt.
-                notePadProcess = Process.Start("notepad.exe", e.ErrorStructure.File.SQLFileInfo.FullName)
+                Dim notePadProcess As Process = Process.Start("notepad.exe", e.ErrorStructure.File.SQLFileInfo.FullName)
                 Try
                     notePadProcess.WaitForExit()
                 Catch ex As Exception
@@ -255,10 +254,10 @@ Friend Class frmStep70Finished
                 End If
             Else
                 ' The first file that was not run is the one that failed.
-                Dim nextstringtouse As String = "Couldn't upgrade the database" & vbCrLf & vbCrLf & "Upgrade failed on script " & e.FilesNotRun.Item(0).SQLFileInfo.Name & vbCrLf & vbCrLf
-                nextstringtouse = nextstringtouse & "Please contact your database administrator."
+                Dim strMessage As String = "Couldn't upgrade the database" & vbCrLf & vbCrLf & "Upgrade failed on script " & e.FilesNotRun.Item(0).SQLFileInfo.Name & vbCrLf & vbCrLf
+                strMessage = strMessage & "Please contact your database administrator."
                 Beep()
-                MessageBox.Show(nextstringtouse, "Error", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show(strMessage, "Error", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End If
         Else
             Dim displayfilesStringBuilder As StringBuilder = New StringBuilder
@@ -275,21 +274,21 @@ Friend Class frmStep70Finished
                 End If
             Next
 
-            Dim nextstringtouse As String
+            Dim strMessage As String
             If gsettings.IsNewDatabase = True Then
-                nextstringtouse = "Successfully created a new database '"
+                strMessage = "Successfully created a new database '"
             Else
-                nextstringtouse = "Successfully upgraded the database '"
+                strMessage = "Successfully upgraded the database '"
             End If
 
             ' The database name is the Initial Catalog value from the connection string.
-            nextstringtouse = nextstringtouse & gsettings.GetValueFromConnectionString("Initial Catalog") + "'" + vbCrLf + vbCrLf
-            nextstringtouse = nextstringtouse & "These SQL script files were run:" & vbCrLf & displayfilesStringBuilder.ToString
+            strMessage = strMessage & gsettings.GetValueFromConnectionString("Initial Catalog") + "'" + vbCrLf + vbCrLf
+            strMessage = strMessage & "These SQL script files were run:" & vbCrLf & displayfilesStringBuilder.ToString
             If Not gsettings.ShouldUpdateVersionTable Then
-                nextstringtouse = nextstringtouse & vbCrLf + vbCrLf + "SQL Deploy did not update the _zsDataVersion table." + vbCrLf + "Please, update that table manually"
+                strMessage = strMessage & vbCrLf + vbCrLf + "SQL Deploy did not update the _zsDataVersion table." + vbCrLf + "Please, update that table manually"
             End If
             Beep()
-            MessageBox.Show(nextstringtouse, "Result", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show(strMessage, "Result", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
     End Sub
 

@@ -157,16 +157,16 @@ Partial Friend Class zsfrmStatus
 	'**********************************************************************
 	Private Sub PercentUpdate()
 		
-		Dim lngPercentValue As Double
+		Dim dblPercentValue As Double
 		
 		'The percentage value needs to be calculated from the
         'PercentValue and PercentTotal property; a total of 0 shows 0%
-        If Me.mlngPercentTotal <> 0 Then lngPercentValue = (Me.mlngPercentValue / Me.mlngPercentTotal) * 100
+        If Me.mlngPercentTotal <> 0 Then dblPercentValue = (Me.mlngPercentValue / Me.mlngPercentTotal) * 100
 		' The label truncates but the bar rounds: a value of 2 against a total of 3 gives 66.67,
 		' so the label reads 66% while CInt puts the bar at 67.
-		Me.lblPercentAmount.Text = Int(lngPercentValue) & "%"
+		Me.lblPercentAmount.Text = Int(dblPercentValue) & "%"
 		' The setters' caps keep the ratio at or below 100, the bar's default maximum.
-		Me.prgDeployProgress.Value = CInt(lngPercentValue)
+		Me.prgDeployProgress.Value = CInt(dblPercentValue)
 		
 		System.Windows.Forms.Application.DoEvents()
 	End Sub

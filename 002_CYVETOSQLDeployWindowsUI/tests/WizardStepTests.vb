@@ -97,7 +97,7 @@ Public Class WizardStepTests
 
     <Test()> _
     Public Sub FolderStepChecksTheFilesAfterTheLastScriptRun()
-        Dim step40 As frmStep40SelectSQLFiles = frmStep40SelectSQLFiles.FrmLogon
+        Dim step40 As frmStep40SelectSQLFiles = frmStep40SelectSQLFiles.Instance
         step40.LoadForm()
         Dim shown As String = ""
         For Each row As SQLFilesDataSet.SQLFilesRow In step40.SqlFilesDataSet1.SQLFiles
@@ -113,7 +113,7 @@ Public Class WizardStepTests
 
     <Test()> _
     Public Sub FolderStepNeedsOneFileChecked()
-        Dim step40 As frmStep40SelectSQLFiles = frmStep40SelectSQLFiles.FrmLogon
+        Dim step40 As frmStep40SelectSQLFiles = frmStep40SelectSQLFiles.Instance
         step40.LoadForm()
         For Each row As SQLFilesDataSet.SQLFilesRow In step40.SqlFilesDataSet1.SQLFiles
             row.IsEnabled = False
@@ -125,21 +125,21 @@ Public Class WizardStepTests
 
     <Test()> _
     Public Sub SingleFileStepRefusesAMissingFileAndOffersTheNewDatabase()
-        Dim step40 As frmStep40SelectOneFile = frmStep40SelectOneFile.FrmLogon
+        Dim step40 As frmStep40SelectOneFile = frmStep40SelectOneFile.Instance
         step40.ctlFileSQL.Text = Path.Combine(mFolder, "missing.sql")
         NextOn(step40)
         StringAssert.StartsWith("Validation: Couldn't find file", mShown(0))
         step40.ctlFileSQL.Text = Path.Combine(mFolder, "v01.sql")
         NextOn(step40)
         Assert.AreEqual("v01.sql", Loader.gsqlFiles(0).SQLFileInfo.Name)
-        Assert.AreEqual("WizardTestDB", frmStep50ScriptType.FrmLogon.lblNewDatabaseName.Text)
+        Assert.AreEqual("WizardTestDB", frmStep50ScriptType.Instance.lblNewDatabaseName.Text)
         Assert.IsTrue(Loader.gsettings.IsNewDatabase)
     End Sub
 
     <Test()> _
     Public Sub NewDatabaseNeedsCreateDatabaseInTheFirstFile()
         Loader.gsqlFiles.Add(ScriptFile("v03"))
-        Dim step50 As frmStep50ScriptType = frmStep50ScriptType.FrmLogon
+        Dim step50 As frmStep50ScriptType = frmStep50ScriptType.Instance
         step50.LoadForm()
         step50.ctlOptionNew.Checked = True
         NextOn(step50)
@@ -151,7 +151,7 @@ Public Class WizardStepTests
     <Test()> _
     Public Sub ConnectionStepRefusesABadTimeoutThenTestsTheConnection()
         Loader.gsqlFiles.Add(ScriptFile("v03"))
-        Dim step60 As frmStep60ValidateConnection = frmStep60ValidateConnection.FrmLogon
+        Dim step60 As frmStep60ValidateConnection = frmStep60ValidateConnection.Instance
         step60.LoadForm()
         step60.ctlTimeOut.Text = "abc"
         NextOn(step60)
@@ -162,7 +162,7 @@ Public Class WizardStepTests
         step60.ctlTimeOut.Text = "7"
         NextOn(step60)
         Assert.AreEqual(7, Loader.gsettings.TimeOut)
-        Assert.AreEqual("1", frmStep70Finished.FrmLogon.lblNumberOfFiles.Text)
+        Assert.AreEqual("1", frmStep70Finished.Instance.lblNumberOfFiles.Text)
     End Sub
 
     <Test()> _
@@ -171,7 +171,7 @@ Public Class WizardStepTests
         Loader.gsqlFiles.Add(ScriptFile("missing"))
         Loader.gsettings.Mode = UserModeEnum.ReconcileMode
         Loader.gsettings.IsNewDatabase = True
-        Dim step60 As frmStep60ValidateConnection = frmStep60ValidateConnection.FrmLogon
+        Dim step60 As frmStep60ValidateConnection = frmStep60ValidateConnection.Instance
         step60.LoadForm()
         step60.rdoSQLPermissionsPassword.Checked = True
         step60.ctlLogin.Text = "sa"
@@ -214,7 +214,7 @@ Public Class WizardStepTests
 
     <Test()> _
     Public Sub DataLinkDialogEditsTheConnectionString()
-        Dim step60 As frmStep60ValidateConnection = frmStep60ValidateConnection.FrmLogon
+        Dim step60 As frmStep60ValidateConnection = frmStep60ValidateConnection.Instance
         step60.LoadForm()
         step60.Show()
         step60.btnUDL.PerformClick()
@@ -236,7 +236,7 @@ Public Class WizardStepTests
         Dim files As New SQLFileCollection
         files.Add(ScriptFile("v01"))
         Dim finished As New SQLFileFinishedEventArgs(False, Nothing, files, New SQLFileCollection, TimeSpan.Zero)
-        GetType(frmStep70Finished).GetMethod("databaseUpgrader_SQLFileProcessFinished", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmStep70Finished.FrmLogon, New Object() {Nothing, finished})
+        GetType(frmStep70Finished).GetMethod("databaseUpgrader_SQLFileProcessFinished", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmStep70Finished.Instance, New Object() {Nothing, finished})
         StringAssert.StartsWith("Reconcile: The database differs from the selected SQL scripts.", mShown(0))
     End Sub
 
