@@ -49,7 +49,7 @@ Friend Class frmStep50ScriptType
 
                    gsettings.IsNewDatabase = True
                    Dim strTEMP As String = ""
-                   ' In compare mode the scripts target a copy, so the label shows the name with
+                   ' In reconcile mode the scripts target a copy, so the label shows the name with
                    ' "_TEMP" appended; for example "Sales" becomes "Sales_TEMP". In other modes
                    ' the bare name is shown.
                    If gsettings.Mode = UserModeEnum.ReconcileMode Then
@@ -93,7 +93,7 @@ Friend Class frmStep50ScriptType
 
    Protected Overrides Sub OnBack()
        Dim frmPrevious As Form
-       ' New and compare modes pick several files, so going back refreshes and returns to the
+       ' Automatic and reconcile modes pick several files, so going back refreshes and returns to the
        ' multi-file page. Other modes return to the single-file page.
        If gsettings.Mode = UserModeEnum.AutomaticMode Or gsettings.Mode = UserModeEnum.ReconcileMode Then
            frmStep40SelectSQLFiles.Instance.RefreshExistingList()
@@ -139,7 +139,7 @@ Friend Class frmStep50ScriptType
            lblExistingDatabase.Visible = False
            lblExistingDatabaseName.Visible = False
            picExistingDatabase.Visible = False
-           ' Only compare mode shows the original database name and the step list in lblInfo2;
+           ' Only reconcile mode shows the original database name and the step list in lblInfo2;
            ' the lines above hide them in every other case.
            Dim strTEMP As String = ""
            If gsettings.Mode = UserModeEnum.ReconcileMode Then

@@ -115,7 +115,7 @@ Friend Class frmStep60ValidateConnection
 
         'show action on all other versions
         If Loader.gsettings.Mode <> CYVETO.SQLDeploy.Business.UserModeEnum.ReconcileMode Then
-            ' The version-table option is shown in every mode except ReconcileScriptMode.
+            ' The version-table option is shown in every mode except ReconcileMode.
             chkUpdateVersionTable.Visible = True
             lblUpdateVersionTable.Visible = True
         End If

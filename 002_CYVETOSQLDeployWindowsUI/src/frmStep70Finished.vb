@@ -6,7 +6,7 @@ Imports System.Text
 
 ''' <summary>
 ''' Runs the wizard's final step, either creating or upgrading the target database from the selected
-''' SQL script files or, in verify mode, reconciling them. LoadForm fills the labels from the shared
+''' SQL script files or, in reconcile mode, reconciling them. LoadForm fills the labels from the shared
 ''' globals gsettings, gsqlFiles and gstrLastScriptRun, and OnFinish then starts the
 ''' DatabaseUpgrader run with the status form showing. While scripts run, the upgrader raises events
 ''' that update progress, report errors and finally report success or failure. On failure the user
@@ -74,7 +74,7 @@ Friend Class frmStep70Finished
     End Sub
 
     ''' <summary>
-    ''' Must run before the form is shown. Outside verify mode gsqlFiles must hold at least one
+    ''' Must run before the form is shown. Outside reconcile mode gsqlFiles must hold at least one
     ''' file, or the Item(Count - 1) lookup throws.
     ''' </summary>
     Public Sub LoadForm()
