@@ -6,12 +6,12 @@ using System.Text.RegularExpressions;
 namespace NorthwindSQLDeploy.zsValidate.UpdateBackend
 {
 	/// <summary>
-	/// Summary description for DatabaseDiffrence.
+	/// Summary description for DatabaseDifference.
 	/// </summary>
-	public class DatabaseDiffrence
+	public class DatabaseDifference
 	{
 		// constructor
-		public DatabaseDiffrence()
+		public DatabaseDifference()
 		{
 			
 		}
@@ -52,8 +52,8 @@ namespace NorthwindSQLDeploy.zsValidate.UpdateBackend
 			return "\"" + (value == null ? "" : value.Replace("\"", "")) + "\"";
 		}
 
-		// Main function to perform the diffrence on the database
-		public static bool AreDatabasesDiffrent(string strServer1, string strServer2, string strDatabaseName, string strServerPath)
+		// Main function to perform the difference on the database
+		public static bool AreDatabasesDifferent(string strServer1, string strServer2, string strDatabaseName, string strServerPath)
 		{
 			// Scripter 1
 			Process p								= new Process();
@@ -75,7 +75,7 @@ namespace NorthwindSQLDeploy.zsValidate.UpdateBackend
 			p2.Start();
 			p2.WaitForExit();
 			p2.Dispose();
-            // Find diffrences
+            // Find differences
 			System.IO.File.Delete(strServerPath+ "Diffrences.txt");
 
 			Process PCMP							= new Process();
@@ -91,12 +91,12 @@ namespace NorthwindSQLDeploy.zsValidate.UpdateBackend
 			// Check if the file got created
 			if (System.IO.File.Exists(strServerPath+"Diffrences.txt"))
 			{
-				// File Exists, files are diffrent. Return true
+				// File Exists, files are different. Return true
 				return true;
 			}
 			else
 			{
-				// File does not exist, files are NOT diffrent. Return false
+				// File does not exist, files are NOT different. Return false
 				return false;
 			}    
 		}
