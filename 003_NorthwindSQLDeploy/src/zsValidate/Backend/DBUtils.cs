@@ -1,11 +1,10 @@
 /*
  * Reads, builds and edits connection strings, tests a connection, asks SQL Server whether a named
  * database exists, runs an external tool to script a database to a file, and compares two script
- * files into an HTML table. The connection string helpers share one key=value; format, so a string
- * from BuildSQLConnectionString can be read back by GetValueFromConnectionString and extended by
- * SetValueInConnectionString. Script comparison first runs a line diff. It then maps each changed
- * block back to the whole GO-delimited statements that contain it, using the private splitting and
- * lookup helpers. All members are static and keep no state between calls.
+ * files into an HTML table (through CYVETO.Framework.Utilities.ScriptDiff). The connection string
+ * helpers share one key=value; format, so a string from BuildSQLConnectionString can be read back
+ * by GetValueFromConnectionString and extended by SetValueInConnectionString. All members are
+ * static and keep no state between calls.
  */
 using System;
 using System.Data;
@@ -32,7 +31,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend
 
 
 
-		// Dermine the value of an item in a connection string, returns empty string if not found
+		// Determine the value of an item in a connection string, returns empty string if not found
 		static public string GetValueFromConnectionString(string ConnectionString, string item)
 		{
 			// The key is matched case-insensitively, and the value runs lazily up to the first ';'
@@ -72,31 +71,31 @@ namespace NorthwindSQLDeploy.zsValidate.Backend
 			// variable to script to
 			string scriptName=ScriptURL;
 
-			ProcessStartInfo proc = new ProcessStartInfo();
-			proc.FileName = AppDomain.CurrentDomain.BaseDirectory + "Reconcile/scptxfr.exe";
+			ProcessStartInfo startInfo = new ProcessStartInfo();
+			startInfo.FileName = AppDomain.CurrentDomain.BaseDirectory + "Reconcile/scptxfr.exe";
 			// The tool runs from the Reconcile folder under the application's base directory and
 			// writes the script to scriptName.
-			proc.Arguments = " /s " + QuoteArgument(server) + " /d " + QuoteArgument(database) + " /H /f " + QuoteArgument(scriptName) + " ";
+			startInfo.Arguments = " /s " + QuoteArgument(server) + " /d " + QuoteArgument(database) + " /H /f " + QuoteArgument(scriptName) + " ";
 			// Any non-empty Integrated Security value, including False, selects /I. Otherwise only
 			// the password is passed, with /P.
 			if (integratedSecurity.Length > 0)
 			{
-				proc.Arguments += " /I ";
+				startInfo.Arguments += " /I ";
 			}
 			else
 			{
-				proc.Arguments += "/P " + QuoteArgument(password);
+				startInfo.Arguments += "/P " + QuoteArgument(password);
 			}
-			proc.CreateNoWindow = true;
-			proc.WindowStyle = ProcessWindowStyle.Hidden;
-			proc.UseShellExecute = true;
+			startInfo.CreateNoWindow = true;
+			startInfo.WindowStyle = ProcessWindowStyle.Hidden;
+			startInfo.UseShellExecute = true;
 
 			// Allows us to wait for the process to end
-			Process ret = Process.Start(proc);
+			Process process = Process.Start(startInfo);
 			// Blocks the request until the tool exits, so the tool has finished writing the script
 			// file before the method returns.
-			ret.WaitForExit();
-			ret.Dispose();
+			process.WaitForExit();
+			process.Dispose();
 
 			Response.Write("&nbsp; Done. ");
 			Response.Flush();

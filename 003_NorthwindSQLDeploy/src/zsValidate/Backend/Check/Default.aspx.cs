@@ -1,6 +1,6 @@
 /*
  * Entry page for the check folder that redirects every request, first load or postback, straight
- * to CheckBackend01.aspx from Page_Load.
+ * to the server page CheckBackend02.aspx from Page_Load.
  */
 namespace NorthwindSQLDeploy.zsValidate.Backend.Check
 {

@@ -1,5 +1,5 @@
 /*
- * Entry page for the drop folder that redirects every request to DropBackend01.aspx, since
+ * Entry page for the drop folder that redirects every request to DropBackend02.aspx, since
  * Page_Load calls Response.Redirect unconditionally before any content is rendered.
  */
 namespace NorthwindSQLDeploy.zsValidate.Backend.Drop

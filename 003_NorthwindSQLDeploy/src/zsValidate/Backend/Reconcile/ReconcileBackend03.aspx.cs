@@ -46,7 +46,6 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Reconcile
 			
 			if (!Page.IsPostBack)
 			{
-				DatabaseUpgrader du					= new DatabaseUpgrader();
 				Settings s							= new Settings();
 				s.FolderPath						= Server.MapPath(Global.NorthwindSQLDeployDatabaseScriptsDir);
 				SQLFileFinder sf					= new SQLFileFinder();
@@ -81,10 +80,10 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Reconcile
 			InitializeComponent();
 			base.OnInit(e);
 		}
-		/// summary>
+		/// <summary>
 		///		Required method for Designer support - do not modify
 		///		the contents of this method with the code editor.
-		/// /summary>
+		/// </summary>
 		private void InitializeComponent()
 		{
 			this.Button2.Click += new System.EventHandler(this.Button2_Click);
@@ -252,8 +251,8 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Reconcile
 				Global.NorthwindSQLDeployDatabaseName + "_TEMP <img border=0 src=../images/LeaveSite.gif></a> ...");
 			Response.Flush();
 
-			string diffrence				= "";
-			bool databaseScriptEqual		= DBUtils.CompareScripts(strfilenameNew, strfilenameOriginal, Response, out diffrence);
+			string difference				= "";
+			bool databaseScriptEqual		= DBUtils.CompareScripts(strfilenameNew, strfilenameOriginal, Response, out difference);
 				
 
 			Response.Write("<br>&nbsp;&nbsp;&nbsp;&nbsp;Dropping Temporary database (" + databaseName + "_TEMP)... Done.<br><br>");  
@@ -267,8 +266,8 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Reconcile
 			else
 			{
 				Response.Write(Global.WebMessageBoxHtml("<b>Database not Identical</b>", "The Database is not identical to the scripts", 15, true));
-				diffrence					= "<table border=0><tr><td width=15></td><td>" + diffrence + "</td></tr></table>";
-				Response.Write("<br>" +  diffrence + "<br>");
+				difference					= "<table border=0><tr><td width=15></td><td>" + difference + "</td></tr></table>";
+				Response.Write("<br>" +  difference + "<br>");
 				Response.Flush();
                 
             }

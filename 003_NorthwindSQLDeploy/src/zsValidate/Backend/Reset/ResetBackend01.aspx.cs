@@ -60,10 +60,10 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Reset
 			InitializeComponent();
 			base.OnInit(e);
 		}
-		/// summary>
+		/// <summary>
 		///		Required method for Designer support - do not modify
 		///		the contents of this method with the code editor.
-		/// /summary>
+		/// </summary>
 		private void InitializeComponent()
 		{    
 			this.Button2.Click += new System.EventHandler(this.Button2_Click);

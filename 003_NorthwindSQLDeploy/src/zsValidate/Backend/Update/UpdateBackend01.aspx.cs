@@ -51,7 +51,7 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Update
 			settings.Mode = UserModeEnum.AutomaticMode;
 
 			SQLFileFinder SQLFinder  = new SQLFileFinder();
-			// The finder is filled from the folder path in simple-interface mode and then bound
+			// The finder is filled from the folder path in automatic mode and then bound
 			// directly as the grid's data source.
 			SQLFinder.FillAdvanced(settings);
 

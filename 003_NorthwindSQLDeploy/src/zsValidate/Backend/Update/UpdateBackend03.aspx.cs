@@ -134,27 +134,26 @@ namespace NorthwindSQLDeploy.zsValidate.Backend.Update
 
 		private void FillGrid()
 		{
-			// The flag is true when the database already exists. IsNewDatabase is its inverse, and
-			// both branches below act only when the database is absent.
-			bool isNewDatabaseBool = DBUtils.DoesDatabaseExist(Global.NorthwindSQLDeployDatabaseName, Session["ConnectionString"].ToString());
-			DatabaseUpgrader du = new DatabaseUpgrader();
+			// IsNewDatabase is the inverse of databaseExists, and both branches below act only when
+			// the database is absent.
+			bool databaseExists = DBUtils.DoesDatabaseExist(Global.NorthwindSQLDeployDatabaseName, Session["ConnectionString"].ToString());
 
 			Settings settings = new Settings();
 			settings.FolderPath = Server.MapPath(Global.NorthwindSQLDeployDatabaseScriptsDir);
 			settings.Connection = Session["ConnectionString"].ToString();
-			settings.IsNewDatabase = !isNewDatabaseBool;
+			settings.IsNewDatabase = !databaseExists;
 			
 			
 			SQLFileFinder SQLFinder  = new SQLFileFinder();
 			SQLFinder.FillAdvanced(settings);
 
-			if(!isNewDatabaseBool)
+			if(!databaseExists)
 			{
 				SQLFinder.SetEnabledOnAllFiles(true);
 			}
 
 
-			if(!isNewDatabaseBool)
+			if(!databaseExists)
 			{
 				// The check ignores case, so a connection string containing "integrated
 				// security=sspi" also triggers the warning.
