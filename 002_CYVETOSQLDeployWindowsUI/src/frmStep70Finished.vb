@@ -180,7 +180,7 @@ Friend Class frmStep70Finished
         If Not (e.Message + e.SQLText).Trim = "" Then
             mStatusForm.FormText = e.Message + vbCrLf + e.SQLText
         End If
-        mStatusForm.PercentValue = e.PerecentComplete
+        mStatusForm.PercentValue = e.PercentComplete
         System.Windows.Forms.Application.DoEvents()
     End Sub
 

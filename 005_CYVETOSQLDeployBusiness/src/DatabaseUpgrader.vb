@@ -76,7 +76,6 @@ Public Class DatabaseUpgrader
         ' Checked up front so that no temporary database is created when the scripting tool
         ' cannot run.
         If Not File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory(), "SCPTXFR.exe")) Then Throw New Exception("SCPTXFR.exe was not found")
-        Dim CurrentOutput As String = ""
 
         ' With pooling off, closed connections are really released on the server, which lets
         ' the later DROP DATABASE on the copy go ahead. This changes the caller's Settings
@@ -89,7 +88,7 @@ Public Class DatabaseUpgrader
         'if different, offer to run ExamDiff to check the difference
         Dim scriptsDBName As String = files(0).GetDatabaseName
         ' Start time for the TimeTaken reported in the finished event at the end.
-        Dim sb As System.DateTime = System.DateTime.Now
+        Dim startTime As System.DateTime = System.DateTime.Now
         Dim scriptFile As SQLFile
 
         ' The same connection pointed at master, used for the login check and for dropping the
@@ -121,11 +120,11 @@ Public Class DatabaseUpgrader
             "", Nothing, 25))
         ' Picks SCPTXFR's login switch: /I when the connection says Integrated Security=SSPI,
         ' otherwise /P followed by the connection's password.
-        Dim Sspi As String = ""
+        Dim loginSwitch As String = ""
         If settings.GetValueFromConnectionString("Integrated Security") = "SSPI" Then
-            Sspi = "/I"
+            loginSwitch = "/I"
         Else
-            Sspi = "/P " & settings.GetValueFromConnectionString("Password")
+            loginSwitch = "/P " & settings.GetValueFromConnectionString("Password")
         End If
 
         ' Scripts out the live database to CurrentDatabase.sql in the current working
@@ -136,7 +135,7 @@ Public Class DatabaseUpgrader
         scptxfrCurrent = New Process
         ' The server comes from the connection's Data Source and the database is the live one,
         ' not the _TEMP copy.
-        scptxfrCurrent.StartInfo = New ProcessStartInfo(AppDomain.CurrentDomain.BaseDirectory() & "\SCPTXFR.exe", "/s " & settings.GetValueFromConnectionString("Data Source") & " /d " & scriptsDBName & " " & Sspi & " /f CurrentDatabase.sql /H /A")
+        scptxfrCurrent.StartInfo = New ProcessStartInfo(AppDomain.CurrentDomain.BaseDirectory() & "\SCPTXFR.exe", "/s " & settings.GetValueFromConnectionString("Data Source") & " /d " & scriptsDBName & " " & loginSwitch & " /f CurrentDatabase.sql /H /A")
         scptxfrCurrent.StartInfo.CreateNoWindow = True
         scptxfrCurrent.StartInfo.UseShellExecute = True
         scptxfrCurrent.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
@@ -151,7 +150,7 @@ Public Class DatabaseUpgrader
 
         scptxfrNew = New Process
         ' Same call as above, but against the _TEMP copy and writing ScriptDatabase.sql.
-        scptxfrNew.StartInfo = New ProcessStartInfo(AppDomain.CurrentDomain.BaseDirectory() & "\SCPTXFR.exe", "/s " & settings.GetValueFromConnectionString("Data Source") & " /d " & scriptsDBName & "_TEMP " & Sspi & " /f ScriptDatabase.sql /H /A")
+        scptxfrNew.StartInfo = New ProcessStartInfo(AppDomain.CurrentDomain.BaseDirectory() & "\SCPTXFR.exe", "/s " & settings.GetValueFromConnectionString("Data Source") & " /d " & scriptsDBName & "_TEMP " & loginSwitch & " /f ScriptDatabase.sql /H /A")
         scptxfrNew.StartInfo.CreateNoWindow = True
         scptxfrNew.StartInfo.UseShellExecute = True
         scptxfrNew.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
@@ -229,11 +228,11 @@ Public Class DatabaseUpgrader
 
         ' Trigger a Finished File event
 
-        Dim se As System.DateTime = System.DateTime.Now
-        Dim utcTime As System.TimeSpan = se.Subtract(sb)
+        Dim endTime As System.DateTime = System.DateTime.Now
+        Dim timeTaken As System.TimeSpan = endTime.Subtract(startTime)
         ' Success means the copy matched the live database; every file is listed as run and
         ' FilesNotRun is empty.
-        Me.OnSQLFileProcessFinished(New SQLFileFinishedEventArgs(SameDatabase, Nothing, files, New SQLFileCollection, utcTime))
+        Me.OnSQLFileProcessFinished(New SQLFileFinishedEventArgs(SameDatabase, Nothing, files, New SQLFileCollection, timeTaken))
         ' Either the comparison HTML from CompareScripts or the fixed heading when the
         ' databases match.
         Return html
@@ -260,7 +259,7 @@ Public Class DatabaseUpgrader
             Dim FilesRun As New SQLFileCollection
             Dim FilesNotRun As New SQLFileCollection
 
-            Dim sb As System.DateTime = System.DateTime.Now
+            Dim startTime As System.DateTime = System.DateTime.Now
 
             ' ReconcileScripts passes the "_TEMP" name here; otherwise the name comes from the
             ' first file's CREATE DATABASE and may be empty.
@@ -285,8 +284,6 @@ Public Class DatabaseUpgrader
                 ' on. A new database gets it after its first script has created the database.
                 If Not (Me.zsDataVersionTableExists(settings)) Then Throw New Exception("Please create the zsDataVersionTable first")
             End If
-
-            Dim success As Boolean = True
 
             For Each File As SQLFile In files
                 FilesNotRun.Add(File)
@@ -320,9 +317,9 @@ Public Class DatabaseUpgrader
 
                     'Tell the user what happened
                     'Trigger a Finished File event
-                    Dim se As System.DateTime = System.DateTime.Now
-                    Dim utcTime As System.TimeSpan = se.Subtract(sb)
-                    Me.OnSQLFileProcessFinished(New SQLFileFinishedEventArgs(False, RetStruct, FilesRun, FilesNotRun, utcTime))
+                    Dim endTime As System.DateTime = System.DateTime.Now
+                    Dim timeTaken As System.TimeSpan = endTime.Subtract(startTime)
+                    Me.OnSQLFileProcessFinished(New SQLFileFinishedEventArgs(False, RetStruct, FilesRun, FilesNotRun, timeTaken))
 
                     'Stop the process from running any further
                     Exit Sub
@@ -364,16 +361,15 @@ Public Class DatabaseUpgrader
                         RetStructError.File = File
                         RetStructError.ErrorCmdText = ""
                         ' Trigger a Finished File event
-                        Dim se As System.DateTime = System.DateTime.Now
-                        Dim utcTime As System.TimeSpan = se.Subtract(sb)
-                        Me.OnSQLFileProcessFinished(New SQLFileFinishedEventArgs(False, RetStructError, FilesRun, FilesNotRun, utcTime))
+                        Dim endTime As System.DateTime = System.DateTime.Now
+                        Dim timeTaken As System.TimeSpan = endTime.Subtract(startTime)
+                        Me.OnSQLFileProcessFinished(New SQLFileFinishedEventArgs(False, RetStructError, FilesRun, FilesNotRun, timeTaken))
                         'Stop the process from running any further
                         Exit Sub
                     End Try
                 End If
 
                 ' Record the script in the _zsDataVersion table (only if the script is completed successfully)
-                success = True
                 If settings.ShouldUpdateVersionTable Then
                     ' Written only after the file's statements have all run, so a file that
                     ' failed never gets a version record. An exception here goes to the outer
@@ -388,9 +384,9 @@ Public Class DatabaseUpgrader
             If raiseSuccessEvent Then
 
                 'Trigger a Finished File event
-                Dim se As System.DateTime = System.DateTime.Now
-                Dim utcTime As System.TimeSpan = se.Subtract(sb)
-                Me.OnSQLFileProcessFinished(New SQLFileFinishedEventArgs(True, Nothing, FilesRun, FilesNotRun, utcTime))
+                Dim endTime As System.DateTime = System.DateTime.Now
+                Dim timeTaken As System.TimeSpan = endTime.Subtract(startTime)
+                Me.OnSQLFileProcessFinished(New SQLFileFinishedEventArgs(True, Nothing, FilesRun, FilesNotRun, timeTaken))
 
             End If
 
@@ -412,8 +408,8 @@ Public Class DatabaseUpgrader
         Dim versionFile As New SQLFile
         If Not File.Exists(filename) Then
             Try
-                Dim ass As Assembly = Assembly.GetExecutingAssembly()
-                Dim stream As Stream = ass.GetManifestResourceStream(ass.GetName().Name & "." & "_zsDataVersion.sql")
+                Dim thisAssembly As Assembly = Assembly.GetExecutingAssembly()
+                Dim stream As Stream = thisAssembly.GetManifestResourceStream(thisAssembly.GetName().Name & "." & "_zsDataVersion.sql")
                 Dim sr As New StreamReader(stream)
                 ' The resource is copied to disk once, so later calls read the file directly.
                 Dim sw As StreamWriter = File.CreateText(filename)
@@ -451,7 +447,7 @@ Public Class DatabaseUpgrader
         Try
             cn.Open()
             ' Matches on the table name alone, in any schema.
-            Dim cmd As New SqlCommand("select count(*) from INFORMATION_SCHEMA.Tables where TABLE_NAME='_zsDataVersion'".ToString, cn)
+            Dim cmd As New SqlCommand("select count(*) from INFORMATION_SCHEMA.Tables where TABLE_NAME='_zsDataVersion'", cn)
             Dim Result As Integer
             Result = Integer.Parse(cmd.ExecuteScalar.ToString)
             'If the script returned 0 then the table doesn't exist.
@@ -518,7 +514,7 @@ Public Class DatabaseUpgrader
     ''' </summary>
     Private Sub zsDataVersionTableUpdate(ByVal settings As Settings, ByVal File As SQLFile, Optional ByVal strNote As String = "")
         ' SSWSQLDeploy/UserName/MachineName
-        Dim strEmp As String = "SSWSQLDeploy/" & Environment.UserName.ToString & "/" & Environment.MachineName.ToString
+        Dim strEmp As String = "SSWSQLDeploy/" & Environment.UserName & "/" & Environment.MachineName
 
         Dim cn As New SqlConnection(settings.Connection)
         Try
@@ -722,7 +718,7 @@ Public Class SQLFileStatusEventArgs
     ''' A percentage from 0 to 100 within the current file, or a stage value of 25, 50 or 75
     ''' during a reconcile.
     ''' </summary>
-    ReadOnly Property PerecentComplete() As Integer
+    ReadOnly Property PercentComplete() As Integer
         Get
             Return m_percentComplete
         End Get
