@@ -36,7 +36,7 @@ namespace RenriVia
 			//Get the current Database Version
 			SqlConnection cnn = new SqlConnection(strCnn);
 			string strCurrentDatabaseVersion = "";
-			DirectoryInfo getDirectory;
+			DirectoryInfo diScripts;
 			// The connection is closed in the finally, also when the query or the path fails.
 			try
 			{
@@ -53,25 +53,25 @@ namespace RenriVia
 				}
 
 				//Get the new database version from the SQL directory on this machine
-				getDirectory = new DirectoryInfo(strSQLScriptPath);
+				diScripts = new DirectoryInfo(strSQLScriptPath);
 			}
 			finally
 			{
 				cnn.Close();
 			}
 		
-			ArrayList LastVersion = new ArrayList();
-			foreach (FileInfo file in getDirectory.GetFiles("*.sql")) 
+			ArrayList alFiles = new ArrayList();
+			foreach (FileInfo file in diScripts.GetFiles("*.sql")) 
 			{
-				LastVersion.Add(file.Name.Trim().ToLower());
+				alFiles.Add(file.Name.Trim().ToLower());
 			}
-			if (LastVersion.Count == 0) // there are no SQL files
+			if (alFiles.Count == 0) // there are no SQL files
 				throw new Exception("There are no SQL files in this directory");
 			
 			//the last alphabetical file in the sql directory is the latest database
-			LastVersion.Sort();
+			alFiles.Sort();
 			// Sorting is by string, so v10.sql comes before v9.sql.
-			mstrNewDatabaseVersion = LastVersion[LastVersion.Count-1].ToString();
+			mstrNewDatabaseVersion = alFiles[alFiles.Count-1].ToString();
 
 			mstrCurrentDatabaseVersion = strCurrentDatabaseVersion.Trim().ToLower();
 

@@ -1,7 +1,7 @@
-Imports System.data
-Imports System.data.SqlClient
-Imports System.io
-Imports System.collections
+Imports System.Data
+Imports System.Data.SqlClient
+Imports System.IO
+Imports System.Collections
 
 Namespace RenriVia.RenriVia
 ''' <summary>
@@ -52,7 +52,7 @@ Namespace RenriVia.RenriVia
 
 
         Dim dbCnn As New SqlConnection(Me.strCnn)
-        Dim strCurrentFileLoc As String = ""
+        Dim strCurrentScriptFile As String = ""
         Dim diScripts As DirectoryInfo
         Dim fiFile As FileInfo
 
@@ -68,10 +68,10 @@ Namespace RenriVia.RenriVia
             ' Only the first row is read, which the DESC order makes the highest ChangeId. An empty
             ' table leaves this blank, so any script file counts as different.
             If srdLatestFiles.Read Then
-                strCurrentFileLoc = srdLatestFiles("ScriptFile").ToString
+                strCurrentScriptFile = srdLatestFiles("ScriptFile").ToString
             End If
 
-            ' get latest sql file in Me directory
+            ' get latest sql file in this directory
             diScripts = New DirectoryInfo(Me.strSQLScriptPath)
         Finally
             dbCnn.Close()
@@ -92,7 +92,7 @@ Namespace RenriVia.RenriVia
 			' as newest.
 			alFiles.Sort()
 			mstrNewDatabaseVersion = alFiles.Item(alFiles.Count - 1).ToString
-			mstrCurrentDatabaseVersion = strCurrentFileLoc.Trim.ToLower
+			mstrCurrentDatabaseVersion = strCurrentScriptFile.Trim.ToLower
 
 			Return (mstrNewDatabaseVersion <> mstrCurrentDatabaseVersion)
 		End If
