@@ -1,7 +1,7 @@
 /*
  * Tests the database upgrader, SQL script and project settings classes against a local SQL Server
  * reached with Windows authentication. Most database tests follow one order:
- * CreateSSWSQLDEPOYNorthWindSample runs every script in the samples folder against master, the
+ * CreateSSWSQLDEPLOYNorthWindSample runs every script in the samples folder against master, the
  * test queries the result over its own connection, and DropSSWSQLDEPLOYNorthWindSample runs a drop
  * script so the next test starts without the database. Upgrade progress arrives through the
  * upgrader's events and is written to the console, with the lastRanScript field shared between
@@ -50,14 +50,14 @@ namespace CYVETO.SQLDeploy.UnitTests
 			object[] args = new object[]{originalQueryString, "Data Source", "TUNA"};
 			// SetValueInQueryString is not public, so it is reached through the Reflection helper
 			// with DatabaseUpgrader given as the type to search.
-			string actualQueryString =((string) Reflection.InvokeMethod("SetValueInQueryString", target, args, typeof(DatabaseUpgrader))).ToString();
+			string actualQueryString = (string) Reflection.InvokeMethod("SetValueInQueryString", target, args, typeof(DatabaseUpgrader));
 
 			Assert.AreEqual(expectedQueryString, actualQueryString, "The value was not set properly in the query string");
 			
 			// A key that is not in the string is expected to be appended as "key=value;" after the
 			// original text, e.g. "...User ID=sa;Data SourceZZ=TUNA;".
 			args = new object[]{originalQueryString, "Data SourceZZ", "TUNA"};
-			actualQueryString = ((string) Reflection.InvokeMethod("SetValueInQueryString", target, args, typeof(DatabaseUpgrader))).ToString();
+			actualQueryString = (string) Reflection.InvokeMethod("SetValueInQueryString", target, args, typeof(DatabaseUpgrader));
 
 			Assert.AreEqual(originalQueryString+"Data SourceZZ=TUNA;", actualQueryString, "The query string was modified when it wasn't meant to");
 		}
@@ -65,7 +65,7 @@ namespace CYVETO.SQLDeploy.UnitTests
 		[Test()]
 		public void CreateDBObjectsTest()
 		{
-			CreateSSWSQLDEPOYNorthWindSample();
+			CreateSSWSQLDEPLOYNorthWindSample();
 
 			// Pooling is off so that Close really ends the session; a pooled connection would keep
 			// a session open in the database and DROP DATABASE would be refused.
@@ -196,7 +196,7 @@ namespace CYVETO.SQLDeploy.UnitTests
 		[Test()]
 		public void CreateDatabaseTest()
 		{
-			CreateSSWSQLDEPOYNorthWindSample();
+			CreateSSWSQLDEPLOYNorthWindSample();
 
 			string connString = "Pooling=False;Integrated Security=SSPI;Persist Security Info=False;Data Source=(local);Initial Catalog=master;";
 			
@@ -214,14 +214,14 @@ namespace CYVETO.SQLDeploy.UnitTests
 
 			SqlCommand checkCommand = new SqlCommand("select name from sysdatabases where name='SSWSQLDeployNorthwindSample'",conn);
 
-			string temp = "";
+			string foundName = "";
 
 			try
 			{
 				// ExecuteScalar returns null when no row matches; the ToString call then throws,
-				// the empty catch swallows it and temp stays "", so the assertion below reports
+				// the empty catch swallows it and foundName stays "", so the assertion below reports
 				// the missing database.
-				temp = checkCommand.ExecuteScalar().ToString();
+				foundName = checkCommand.ExecuteScalar().ToString();
 			}
 			catch
 			{}
@@ -235,7 +235,7 @@ namespace CYVETO.SQLDeploy.UnitTests
 
 			// Both sides are lowercased so the check does not depend on the letter case the
 			// creation script used; checked after the drop, so a failure leaves no database.
-			Assert.AreEqual("SSWSQLDeployNorthwindSample".ToLower(), temp.ToLower(), "Database was not created correctly");
+			Assert.AreEqual("SSWSQLDeployNorthwindSample".ToLower(), foundName.ToLower(), "Database was not created correctly");
 		}
 
 
@@ -253,7 +253,7 @@ namespace CYVETO.SQLDeploy.UnitTests
 		[Test()]
 		public void zsDataVersionTableCreateAndExistTest()
 		{
-			CreateSSWSQLDEPOYNorthWindSample();
+			CreateSSWSQLDEPLOYNorthWindSample();
 
 			DatabaseUpgrader du = new DatabaseUpgrader();
 
@@ -357,26 +357,26 @@ namespace CYVETO.SQLDeploy.UnitTests
 		/// </summary>
 		private string GetScriptDatabase(string server, string database, string security)
 		{
-			ProcessStartInfo p1 = new ProcessStartInfo();
+			ProcessStartInfo startInfo = new ProcessStartInfo();
       
-			p1.FileName = AppDomain.CurrentDomain.BaseDirectory +"/scptxfr.exe";
+			startInfo.FileName = AppDomain.CurrentDomain.BaseDirectory +"/scptxfr.exe";
 			// The security text is appended as given, after the output file switch.
-			p1.Arguments = " /s " + server + " /d " + database + " /H /f tempScript.sql " + security ; 
-			p1.CreateNoWindow		= true; 
-			p1.WindowStyle		= ProcessWindowStyle.Hidden;
-			p1.UseShellExecute = true;
+			startInfo.Arguments = " /s " + server + " /d " + database + " /H /f tempScript.sql " + security ; 
+			startInfo.CreateNoWindow		= true; 
+			startInfo.WindowStyle		= ProcessWindowStyle.Hidden;
+			startInfo.UseShellExecute = true;
 
-			Process p = Process.Start(p1);
+			Process p = Process.Start(startInfo);
 			p.WaitForExit();
 			
 
 
 			StreamReader sr = new StreamReader(AppDomain.CurrentDomain.BaseDirectory + "/tempScript.sql");
 
-			string temp = sr.ReadToEnd();
+			string script = sr.ReadToEnd();
 			sr.Close();
 
-			return temp;
+			return script;
 		}
 
         /// <summary>
@@ -407,7 +407,7 @@ namespace CYVETO.SQLDeploy.UnitTests
 		/// tell the upgrader and the file finder to treat the sample folder's scripts as building a
 		/// new database.
 		/// </summary>
-		private void CreateSSWSQLDEPOYNorthWindSample()
+		private void CreateSSWSQLDEPLOYNorthWindSample()
 		{
 			Settings settings = new Settings();
 			settings.Connection = "Pooling=false;Integrated Security=SSPI;Persist Security Info=False;Data Source=(local);Initial Catalog=master;";
